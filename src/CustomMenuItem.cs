@@ -1,0 +1,262 @@
+using System;
+using System.Drawing;
+using System.Drawing.Drawing2D;
+using System.Windows.Forms;
+using System.Windows.Forms.Design;
+
+namespace CustomControls
+{
+	public class CustomMenuItem : MenuItem
+	{
+		#region instances declaring
+		private Bitmap icon = null;
+		private string shortcuttext = "";
+
+		private static int iconWidth = SystemInformation.SmallIconSize.Width;
+		private static int iconHeight = SystemInformation.SmallIconSize.Height;
+		private static int leftMarginWidth = iconWidth + 5;
+		private static int selectionHeight;
+		#endregion
+
+		#region properties and static methods
+		public CustomMenuItem()
+		{
+			this.OwnerDraw = true;
+		}
+		
+		public Bitmap Icon
+		{
+			get { return icon; }
+			set { icon = value; }
+		}
+		#endregion
+
+		#region	public methods
+		public void DrawIcon( Graphics g, Image icon, Rectangle bounds, bool selected, bool enabled, bool ischecked )
+		{
+			int dx, x;
+
+			dx = bounds.Top + ( selectionHeight - iconWidth ) / 2;
+			x = bounds.Left + ( leftMarginWidth - iconWidth ) / 2;
+
+			if ( !enabled )	
+				ControlPaint.DrawImageDisabled( g, icon, x, dx, SystemColors.HighlightText );	
+			else if ( selected )
+			{
+				ControlPaint.DrawImageDisabled( g, icon, x, dx, Color.Black );
+				g.DrawImage( icon, x, dx - 1 );	
+			}
+			else
+				g.DrawImage( icon, x, dx );	
+		}
+		public void DrawCheckmark( Graphics g, Rectangle bounds, bool selected )
+		{
+			int dx, x;
+			dx = bounds.Top + ( selectionHeight - iconHeight ) / 2;
+			x = bounds.Left + ( leftMarginWidth - iconWidth ) / 2;
+
+			ControlPaint.DrawMenuGlyph( g, new Rectangle( x + 1, dx, iconWidth, iconWidth ), MenuGlyph.Checkmark );
+			g.DrawRectangle( new Pen( CustomMenu.selectionbordercolor ), x, dx, iconWidth, iconWidth );
+		}
+		
+		public void DrawMenuText( Graphics g, Rectangle bounds, string text, string shortcut, bool enabled, bool toplevel, DrawItemState state )
+		{
+			int l, shortcutWidth, x, dx;;
+			Brush tb;
+			StringFormat fmt = new StringFormat();
+			
+			
+			fmt.HotkeyPrefix = ( ( state & DrawItemState.NoAccelerator ) > 0 ? 
+				System.Drawing.Text.HotkeyPrefix.Hide : System.Drawing.Text.HotkeyPrefix.Show );
+			
+			if ( toplevel )
+			{
+				l= text.IndexOf( "&" );
+				if ( l != -1 ) text= text.Remove( l, 1 );
+			}
+			
+			shortcutWidth = (int)g.MeasureString( text, SystemInformation.MenuFont ).Width;
+			
+			x = ( toplevel ? bounds.Left + ( bounds.Width - shortcutWidth ) / 2 : bounds.Left + iconWidth + 10 );
+			dx = 4; if ( toplevel ) dx = 2;
+			dx = bounds.Top + dx;
+			tb = null;
+			if ( !enabled ) tb= new SolidBrush( Color.FromArgb( 120, SystemColors.MenuText ) );
+			else tb= new SolidBrush( Color.Black );
+			g.DrawString( text, SystemInformation.MenuFont, tb, x, dx, fmt );
+			
+			if (!toplevel)
+			{
+				fmt.FormatFlags |= StringFormatFlags.DirectionRightToLeft;
+				g.DrawString( shortcut, SystemInformation.MenuFont, tb, bounds.Width - 10, dx, fmt );
+			}
+		}
+		
+		public void DrawSeparator(Graphics g, Rectangle bounds)
+		{
+			int y = bounds.Y + bounds.Height/2;
+			g.DrawLine(new Pen(SystemColors.ControlDark), bounds.X + iconWidth + 7, y, bounds.X + bounds.Width - 2, y);
+		}
+		
+		public void DrawBackground( Graphics g, Rectangle bounds, DrawItemState state, bool toplevel, bool hasicon, bool enabled )
+		{
+			bool selected = (state & DrawItemState.Selected) > 0;
+			
+			if( ( state & DrawItemState.Selected ) > 0 || ( state & DrawItemState.HotLight ) > 0 )
+			{
+				if ( toplevel && selected )
+				{			
+					bounds.Inflate( -1, 0 );		
+					g.FillRectangle( new SolidBrush( CustomMenu.toplevelbackgroundcolor ), bounds );
+					ControlPaint.DrawBorder3D( g, bounds.Left, bounds.Top, bounds.Width, bounds.Height, Border3DStyle.Flat, Border3DSide.Left | Border3DSide.Top | Border3DSide.Right );
+				}
+			
+				else 
+					if (enabled == true)
+					{
+						if ( CustomMenu.selectiongradient )	
+						{
+							Rectangle r = new Rectangle( bounds.X,
+								bounds.Y,
+								bounds.Width - 1,
+								bounds.Height - 1 );
+
+							LinearGradientBrush b = 
+								new LinearGradientBrush( 
+								r, 
+								CustomMenu.selectiongradientstart, 
+								CustomMenu.selectiongradientend, 
+								CustomMenu.selectiongradientangle );
+							g.FillRectangle( b, bounds );
+						}
+						else
+						{
+							g.FillRectangle( new SolidBrush( CustomMenu.selectioncolor ), bounds );
+						}
+
+						g.DrawRectangle( 
+							new Pen( CustomMenu.selectionbordercolor ), 
+							bounds.X, 
+							bounds.Y, 
+							bounds.Width - 1, 
+							bounds.Height - 1 );
+					}
+					else
+					{
+						g.FillRectangle( new SolidBrush( CustomMenu.leftmargincolor ), bounds );
+
+						bounds.X += leftMarginWidth;
+						bounds.Width -= leftMarginWidth;
+
+						g.FillRectangle( new SolidBrush( CustomMenu.backgroundcolor ), bounds );
+					}
+			}
+			else
+			{
+				if(toplevel == false)
+				{
+					g.FillRectangle( new SolidBrush( CustomMenu.leftmargincolor ), bounds );
+
+					bounds.X += leftMarginWidth;
+					bounds.Width -= leftMarginWidth;
+
+					g.FillRectangle( new SolidBrush( CustomMenu.backgroundcolor ), bounds );
+				}
+				else
+				{
+					g.FillRectangle( new SolidBrush( CustomMenu.toplevelbackgroundcolor ), bounds );
+				}
+			}
+		}
+
+		#endregion
+
+		#region overrides
+		protected override void OnMeasureItem( MeasureItemEventArgs e )
+		{
+			base.OnMeasureItem( e );
+			if ( Shortcut != Shortcut.None )
+			{
+				string s = "";
+				int sc = ( int )Shortcut;
+				int key = sc & 0xFF;
+
+				if ( ( sc & ( int )Keys.Control ) > 0 ) s += "Ctrl+";
+				if ( ( sc & ( int )Keys.Shift ) > 0 ) s += "Shift+";
+				if ( ( sc & ( int )Keys.Alt ) > 0 ) s += "Alt+";
+				if ( key >= ( int )Keys.F1 && key <= ( int )Keys.F12 ) 
+					s += "F" + ( key - ( int )Keys.F1 + 1 ); 
+				else
+					if ( Shortcut == Shortcut.Del )
+					{
+						s += "Del";
+					}
+					else
+					{
+						s += (char)key;
+					}
+				shortcuttext = s;
+			}
+
+			if ( Text == "-" )
+			{
+				e.ItemHeight = 8;
+				e.ItemWidth = 4;
+			}
+			else
+			{
+				bool toplevel = Parent == Parent.GetMainMenu();
+				string shortcut = shortcuttext;
+				if ( toplevel )
+				{
+					shortcut = "";
+				}
+				int width = ( int )e.Graphics.MeasureString( Text + shortcut, SystemInformation.MenuFont ).Width;
+				int iconHeight = 4;
+				e.ItemHeight = SystemInformation.MenuHeight + iconHeight;
+
+				if ( toplevel )e.ItemWidth = width - 5;
+				else e.ItemWidth = Math.Max( 160, width + 50 );
+				selectionHeight = e.ItemHeight;
+			}
+		}
+		
+		protected override void OnDrawItem( DrawItemEventArgs e )
+		{
+			base.OnDrawItem( e );
+			
+			Graphics g = e.Graphics;
+			Rectangle bounds = e.Bounds;
+			bool selected = ( e.State & DrawItemState.Selected ) > 0;
+			bool toplevel = Parent == Parent.GetMainMenu();
+			bool hasicon = ( Icon != null );
+			bool enabled = Enabled;
+			
+			DrawBackground( g, bounds, e.State, toplevel, hasicon, Enabled );
+			
+			if ( !hasicon ) 
+			{
+				if ( Checked ) DrawCheckmark( g, bounds, selected );
+			}
+			else DrawIcon( g, Icon, bounds, selected, this.Enabled, this.Checked );
+			if (this.Text == "-")
+			{
+				DrawSeparator(g, bounds);
+			}
+			else
+			{
+				DrawMenuText( g, bounds, Text, shortcuttext, this.Enabled, toplevel, e.State );
+
+				if ( Text == "Help" )
+				{
+					bounds.X += 30;
+					bounds.Width += 490;
+					g.FillRectangle( new SolidBrush( CustomMenu.backgroundcolor ), bounds );
+				}
+
+			}
+		}
+		#endregion
+
+	}
+}

@@ -1,0 +1,13 @@
+using System.Windows.Forms;
+using System.Windows.Forms.Design;
+
+namespace CustomControls
+{
+	public class CustomStatusBar : StatusBar
+	{
+		protected override void OnDrawItem( StatusBarDrawItemEventArgs sbdiea ) 
+		{ 
+			( ( CustomStatusBarPanel )( object )sbdiea.Panel ).DrawPanel( sbdiea ); 
+		} 
+	}
+}

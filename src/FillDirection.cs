@@ -1,0 +1,8 @@
+namespace CustomControls
+{
+    public enum FillDirection
+    {
+        LeftToRight,
+        TopToBottom
+    }
+}
