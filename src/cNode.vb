@@ -19,8 +19,8 @@ Namespace CustomControls
         Private mInstanceName As String
         Private mIsEnable As Boolean
         Private mIsGranted As Boolean
-        Private mTreeNode As New TreeNode()
-        Private mMenuItem As New MenuItem()
+        Private mTreeNode As New TreeNode(Me)
+        Private mMenuItem As New MenuItem(Me)
         ''' <summary>
         ''' Child entries. Find and GrantAccessRight walk them recursively, so the tree may be any
         ''' depth.

@@ -1,0 +1,52 @@
+Namespace Example
+    ''' <summary>
+    ''' One window with the library's controls, their captions loaded on Load.
+    ''' </summary>
+    Public Class MainForm
+        Inherits System.Windows.Forms.Form
+
+        Private lblCode As New CustomControls.Label With {.Name = "lblCode", .Location = New Point(12, 15), .AutoSize = True}
+        Private txtCode As New CustomControls.Textbox With {.Name = "txtCode", .Location = New Point(120, 12), .Mandatory = True}
+        Private chkActive As New CustomControls.CheckBox With {.Name = "chkActive", .Location = New Point(12, 45), .AutoSize = True}
+        Private gpbType As New CustomControls.GroupBox With {.Name = "gpbType", .Location = New Point(12, 75), .Size = New Size(330, 55)}
+        Private rdbRetail As New CustomControls.RadioButton With {.Name = "rdbRetail", .Location = New Point(10, 22), .AutoSize = True}
+        Private rdbTrade As New CustomControls.RadioButton With {.Name = "rdbTrade", .Location = New Point(170, 22), .AutoSize = True}
+        Private tabMain As New CustomControls.TabControl With {.Name = "tabMain", .Location = New Point(12, 140), .Size = New Size(330, 150)}
+        Private lstColour As New CustomControls.ListBox With {.Name = "lstColour", .Dock = DockStyle.Fill}
+        Private tvwMenu As New CustomControls.TreeView With {.Name = "tvwMenu", .Dock = DockStyle.Fill}
+        Private btnSave As New CustomControls.Button With {.Name = "btnSave", .Location = New Point(12, 300)}
+
+        Public Sub New()
+            Me.Name = "frmExample"
+            Me.ClientSize = New Size(360, 340)
+            gpbType.Controls.AddRange(New Control() {rdbRetail, rdbTrade})
+            tabMain.TabPages.Add(New CustomControls.TabPage())
+            tabMain.TabPages.Add(New CustomControls.TabPage())
+            tabMain.TabPages(0).Controls.Add(lstColour)
+            tabMain.TabPages(1).Controls.Add(tvwMenu)
+            Me.Controls.AddRange(New Control() {lblCode, txtCode, chkActive, gpbType, tabMain, btnSave})
+        End Sub
+
+        Private Sub MainForm_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
+            Me.Text = Library.CtrlLbl.GetCaption(Me.Name, Me.Tag, Me.Name)
+            lblCode.LoadCaption() : chkActive.LoadCaption() : gpbType.LoadCaption()
+            rdbRetail.LoadCaption() : rdbTrade.LoadCaption() : tabMain.LoadCaption() : btnSave.LoadCaption()
+
+            Dim loColours As New DataSet()
+            loColours.Tables.Add("Colour").Columns.Add("Code")
+            loColours.Tables(0).Columns.Add("Name")
+            loColours.Tables(0).Rows.Add("R", "Red")
+            loColours.Tables(0).Rows.Add("G", "Green")
+            lstColour.LoadData(loColours, "Name", "Code")
+
+            Dim loMenu As New CustomControls.cNode()
+            loMenu.Add(New CustomControls.oNode("M01", "Orders", "1", True, "O", "frmOrder", "", True))
+            loMenu.Add(New CustomControls.oNode("M02", "Reports", "2", True, "R", "frmReport", "", True))
+            loMenu.GrantAccessRight()
+            For Each loNode As CustomControls.oNode In loMenu
+                tvwMenu.Nodes.Add(loNode.TreeNode)
+            Next
+        End Sub
+
+    End Class
+End Namespace
