@@ -88,6 +88,8 @@ namespace CustomControls
 			this.tbxInput.Size = new System.Drawing.Size(80, 21);
 			this.tbxInput.TabIndex = 0;
 			this.tbxInput.Text = "";
+			this.tbxInput.TextChanged += new System.EventHandler(this.tbxInput_TextChanged);
+			this.tbxInput.KeyDown += new System.Windows.Forms.KeyEventHandler(this.tbxInput_KeyDown);
 			//
 			//btnDropDownList
 			//
@@ -111,6 +113,7 @@ namespace CustomControls
 			this.lbxInput.Size = new System.Drawing.Size(100, 109);
 			this.lbxInput.TabIndex = 2;
 			this.lbxInput.TabStop = false;
+			this.lbxInput.MouseUp += new System.Windows.Forms.MouseEventHandler(this.lbxInput_MouseUp);
 			//
 			//CustomComboBox
 			//

@@ -175,6 +175,7 @@ namespace CustomControls
 		protected override void OnMeasureItem( MeasureItemEventArgs e )
 		{
 			base.OnMeasureItem( e );
+			shortcuttext = "";
 			if ( Shortcut != Shortcut.None )
 			{
 				string s = "";
@@ -187,7 +188,7 @@ namespace CustomControls
 				if ( key >= ( int )Keys.F1 && key <= ( int )Keys.F12 ) 
 					s += "F" + ( key - ( int )Keys.F1 + 1 ); 
 				else
-					if ( Shortcut == Shortcut.Del )
+					if ( key == ( int )Keys.Delete )
 					{
 						s += "Del";
 					}
@@ -247,7 +248,7 @@ namespace CustomControls
 			{
 				DrawMenuText( g, bounds, Text, shortcuttext, this.Enabled, toplevel, e.State );
 
-				if ( Text == "Help" )
+				if ( toplevel && Text == "Help" )
 				{
 					bounds.X += 30;
 					bounds.Width += 490;

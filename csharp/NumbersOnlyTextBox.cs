@@ -17,9 +17,9 @@ namespace CustomControls
 			int key = m.WParam.ToInt32();
 
 			if ( ( key > 47 && key < 58 ) || 
-				key == 46 || ( key > 34 && key < 41 ) || key == 8 )   
+				( m.Msg != 258 && ( key == 46 || ( key > 34 && key < 41 ) ) ) || key == 8 )   
 			{
-				return base.ProcessKeyPreview( ref m );
+				return base.ProcessKeyEventArgs( ref m );
 			}
 			else
 			{
