@@ -15,22 +15,33 @@ Namespace Example
         Private lstColour As New CustomControls.ListBox With {.Name = "lstColour", .Dock = DockStyle.Fill}
         Private tvwMenu As New CustomControls.TreeView With {.Name = "tvwMenu", .Dock = DockStyle.Fill}
         Private btnSave As New CustomControls.Button With {.Name = "btnSave", .Location = New Point(12, 300)}
+        Private numQty As New CustomControls.NumericEdit With {.Name = "numQty", .Location = New Point(360, 12), .Mandatory = True, .AllowZero = False}
+        Private mskCust As New CustomControls.MaskedEdit With {.Name = "mskCust", .Location = New Point(360, 42), .MaskType = CustomControls.MaskedEdit.EnumMaskType.CustCode}
+        Private meaLocation As New CustomControls.MaskedEdita With {.Name = "meaLocation", .Location = New Point(360, 72), .Mandatory = True}
+        Private calDue As New CustomControls.CalendarCombo With {.Name = "calDue", .Location = New Point(360, 102), .Width = 130, .Mandatory = True}
+        Private bbrMain As New CustomControls.ButtonBar With {.Name = "bbrMain", .Location = New Point(360, 140), .Size = New Size(130, 150)}
 
         Public Sub New()
             Me.Name = "frmExample"
-            Me.ClientSize = New Size(360, 340)
+            Me.ClientSize = New Size(510, 340)
             gpbType.Controls.AddRange(New Control() {rdbRetail, rdbTrade})
             tabMain.TabPages.Add(New CustomControls.TabPage())
             tabMain.TabPages.Add(New CustomControls.TabPage())
             tabMain.TabPages(0).Controls.Add(lstColour)
             tabMain.TabPages(1).Controls.Add(tvwMenu)
-            Me.Controls.AddRange(New Control() {lblCode, txtCode, chkActive, gpbType, tabMain, btnSave})
+            Me.Controls.AddRange(New Control() {lblCode, txtCode, chkActive, gpbType, tabMain, btnSave, numQty, mskCust, meaLocation, calDue, bbrMain})
+            bbrMain.Groups.Add("Sales").Items.Add("Order")
+            bbrMain.Groups(0).Items.Add("Invoice")
+            bbrMain.Groups.Add("Stock").Items.Add("Count")
         End Sub
 
         Private Sub MainForm_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
             Me.Text = Library.CtrlLbl.GetCaption(Me.Name, Me.Tag, Me.Name)
             lblCode.LoadCaption() : chkActive.LoadCaption() : gpbType.LoadCaption()
             rdbRetail.LoadCaption() : rdbTrade.LoadCaption() : tabMain.LoadCaption() : btnSave.LoadCaption()
+            bbrMain.LoadCaption()
+            meaLocation.SetText("")
+            calDue.SetValue(Date.Today)
 
             Dim loColours As New DataSet()
             loColours.Tables.Add("Colour").Columns.Add("Code")

@@ -14,7 +14,8 @@ Namespace CustomControls
 Public Class MaskedEdita
 
     ''' <summary>
-    ''' Raised from the txtCode handlers, so sender is txtCode rather than this control.
+    ''' Validated is raised when focus leaves the control; TextChanged from the txtCode handler, so
+    ''' its sender is txtCode rather than this control.
     ''' </summary>
     Public Shadows Event Validated As EventHandler
     Public Shadows Event TextChanged As EventHandler
@@ -159,8 +160,7 @@ Public Class MaskedEdita
         ' Removing first keeps repeated calls from attaching the same handler twice.
         fsuRemoveHandler()
         AddHandler txtCode.TextChanged, AddressOf txtCode_TextChanged_Handler
-        AddHandler txtCode.Validating, AddressOf txtCode_Validating_Handler
-        AddHandler txtCode.Validated, AddressOf txtCode_Validated_Handler
+        AddHandler MyBase.Validated, AddressOf txtCode_Validated_Handler
         AddHandler jmeCode1.TextChanged, AddressOf jmeCode_TextChanged_Handler
         AddHandler jmeCode2.TextChanged, AddressOf jmeCode_TextChanged_Handler
         AddHandler jmeCode3.TextChanged, AddressOf jmeCode_TextChanged_Handler
@@ -168,8 +168,7 @@ Public Class MaskedEdita
 
     Private Sub fsuRemoveHandler()
         RemoveHandler txtCode.TextChanged, AddressOf txtCode_TextChanged_Handler
-        RemoveHandler txtCode.Validating, AddressOf txtCode_Validating_Handler
-        RemoveHandler txtCode.Validated, AddressOf txtCode_Validated_Handler
+        RemoveHandler MyBase.Validated, AddressOf txtCode_Validated_Handler
         RemoveHandler jmeCode1.TextChanged, AddressOf jmeCode_TextChanged_Handler
         RemoveHandler jmeCode2.TextChanged, AddressOf jmeCode_TextChanged_Handler
         RemoveHandler jmeCode3.TextChanged, AddressOf jmeCode_TextChanged_Handler
