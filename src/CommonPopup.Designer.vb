@@ -4,9 +4,9 @@ Namespace CustomControls
 Partial Public Class CommonPopup
     Inherits Form
     Friend WithEvents grdList As GridEX
-    Protected Friend WithEvents btnClose As Button
-    Protected Friend WithEvents btnOk As Button
-    Protected Friend WithEvents gpbSeparator As GroupBox
+    Protected Friend WithEvents btnClose As System.Windows.Forms.Button
+    Protected Friend WithEvents btnOk As System.Windows.Forms.Button
+    Protected Friend WithEvents gpbSeparator As System.Windows.Forms.GroupBox
 
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         If disposing Then

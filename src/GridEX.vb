@@ -196,6 +196,7 @@ Public Class GridEX
         Select Case e.KeyData
 
             Case Keys.F2
+                fsuFunctionKeyEventF2_Click()
                 e.Handled = True
 
             Case Keys.F3

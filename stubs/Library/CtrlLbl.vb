@@ -24,15 +24,21 @@ Namespace Library
             Return BitConverter.GetBytes(CLng(Text(loRows(0), "CTLB_TimeStamp")))
         End Function
 
+        Private Shared moCache As DataTable
+
         ''' <summary>
-        ''' Reads the captions again.
+        ''' Reads the captions again: from the cache XMLLoader.Write made, else from the data.
         ''' </summary>
         Public Shared Sub Load()
-            DataStore.Reload("CtrlLbl")
+            Dim lsFile As String = XMLLoader.CacheFile("CtrlLbl")
+            Dim loSet As New DataSet
+            If IO.File.Exists(lsFile) Then loSet.ReadXml(lsFile)
+            moCache = If(loSet.Tables.Contains("CtrlLbl"), loSet.Tables("CtrlLbl"), DataStore.Table("CtrlLbl").Copy())
         End Sub
 
         Private Shared Function FindCaption(ByVal asFormName As String, ByVal aoInstance As Object, ByVal asCtrlName As String) As DataRow()
-            Return FindRows("CtrlLbl", "CTLB_FormName", asFormName, "CTLB_InstanceName", CStr(aoInstance), "CTLB_CtrlName", asCtrlName)
+            If moCache Is Nothing Then Load()
+            Return FindRows(moCache, "CTLB_FormName", asFormName, "CTLB_InstanceName", CStr(aoInstance), "CTLB_CtrlName", asCtrlName)
         End Function
 
     End Class

@@ -34,22 +34,24 @@ Namespace Library
         End Function
 
         ''' <summary>
-        ''' Reads one table again from the files, leaving the others as they are in memory.
+        ''' A table of the data, made empty with these columns when no file holds it.
         ''' </summary>
-        Friend Sub Reload(ByVal asTable As String)
-            If Data.Tables.Contains(asTable) Then Data.Tables.Remove(asTable)
-            Dim loFiles As DataSet = ReadFiles()
-            If loFiles.Tables.Contains(asTable) Then Data.Merge(loFiles.Tables(asTable))
-        End Sub
+        Friend Function Table(ByVal asTable As String, ByVal ParamArray asColumns() As String) As DataTable
+            If Not Data.Tables.Contains(asTable) Then Data.Tables.Add(asTable)
+            For Each lsColumn As String In asColumns
+                If Not Data.Tables(asTable).Columns.Contains(lsColumn) Then Data.Tables(asTable).Columns.Add(lsColumn, If(lsColumn.EndsWith("TimeStamp"), GetType(Object), GetType(String)))
+            Next
+            Return Data.Tables(asTable)
+        End Function
 
         ''' <summary>
         ''' The rows of a table whose columns equal the given values, given as column, value pairs.
-        ''' A missing table or column, and DBNull, read as "".
+        ''' A missing column, and DBNull, read as "".
         ''' </summary>
-        Friend Function FindRows(ByVal asTable As String, ByVal ParamArray aoColumnValues() As Object) As DataRow()
+        Friend Function FindRows(ByVal aoTable As DataTable, ByVal ParamArray aoColumnValues() As Object) As DataRow()
             Dim loRows As New List(Of DataRow)
-            If Not Data.Tables.Contains(asTable) Then Return loRows.ToArray()
-            For Each loRow As DataRow In Data.Tables(asTable).Rows
+            If aoTable Is Nothing Then Return loRows.ToArray()
+            For Each loRow As DataRow In aoTable.Rows
                 If loRow.RowState = DataRowState.Deleted Then Continue For
                 Dim lbMatch As Boolean = True
                 For i As Integer = 0 To aoColumnValues.Length - 2 Step 2
@@ -58,6 +60,10 @@ Namespace Library
                 If lbMatch Then loRows.Add(loRow)
             Next
             Return loRows.ToArray()
+        End Function
+
+        Friend Function FindRows(ByVal asTable As String, ByVal ParamArray aoColumnValues() As Object) As DataRow()
+            Return FindRows(If(Data.Tables.Contains(asTable), Data.Tables(asTable), Nothing), aoColumnValues)
         End Function
 
         Friend Function Text(ByVal aoRow As DataRow, ByVal asColumn As String) As String
