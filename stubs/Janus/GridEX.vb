@@ -23,6 +23,7 @@ Namespace Janus.Windows.GridEX
         Private miRow As Integer = -3
         Private meFilterMode As FilterMode = FilterMode.None
         Private mbGroupsExpanded As Boolean = True
+        Private mbGroupByBoxVisible As Boolean
         Private meAllowEdit As InheritableBoolean = InheritableBoolean.Default
         Private msGroupByBoxInfoText As String = "Drag a column header here to group by that column"
         Private moFieldChooser As Form
@@ -136,6 +137,8 @@ Namespace Janus.Windows.GridEX
             Dim loGridTable As New GridEXTable(Me, aoTable.TableName)
             For Each loColumn As DataColumn In aoTable.Columns
                 loGridTable.Columns.Add(New GridEXColumn(loGridTable, loColumn.ColumnName, loColumn.DataType, loColumn.Ordinal))
+                ' Decimal (money) columns start with the currency format.
+                If loColumn.DataType Is GetType(Decimal) Then loGridTable.Columns(loColumn.Ordinal).FormatString = "c"
             Next
             Tables.Add(loGridTable)
             If abHierarchical Then
@@ -359,9 +362,10 @@ Namespace Janus.Windows.GridEX
 
         Public Property GroupByBoxVisible() As Boolean
             Get
-                Return moGroupByBox.Visible
+                Return mbGroupByBoxVisible
             End Get
             Set(ByVal Value As Boolean)
+                mbGroupByBoxVisible = Value
                 moGroupByBox.Visible = Value
             End Set
         End Property
@@ -625,7 +629,8 @@ Namespace Janus.Windows.GridEX
             Dim lsHeader As String = String.Join("    ", loColumns.Select(Function(c) c.Caption))
             e.Graphics.DrawString(lsHeader, loFont, Brushes.Black, loBounds.Left, liY)
             liY += liLine
-            Do While miNextRow < GridEX.RowCount AndAlso liY + liLine <= loBounds.Bottom
+            Dim liFirst As Integer = miNextRow
+            Do While miNextRow < GridEX.RowCount AndAlso (liY + liLine <= loBounds.Bottom OrElse miNextRow = liFirst)
                 Dim loRow As GridEXRow = GridEX.GetRow(miNextRow)
                 Dim lsText As String = If(loRow.RowType = RowType.GroupHeader, loRow.GroupCaption,
                     String.Join("    ", loColumns.Select(Function(c) c.Format(loRow.DataRow(c.Key)))))

@@ -48,8 +48,8 @@ Namespace Janus.Windows.GridEX
                     loColumn.HeaderText = loGridColumn.Caption
                     If Me.AutoSizeColumnsMode <> DataGridViewAutoSizeColumnsMode.Fill Then loColumn.Width = Math.Max(loGridColumn.Width, 5)
                 Next
-                Me.RowCount = moGrid.RowCount + Offset
-                If Offset = 1 Then Me.Rows(0).DefaultCellStyle.BackColor = Color.LightYellow
+                Me.RowCount = If(Me.Columns.Count = 0, 0, moGrid.RowCount + Offset)
+                If Offset = 1 AndAlso Me.RowCount > 0 Then Me.Rows(0).DefaultCellStyle.BackColor = Color.LightYellow
                 Me.ReadOnly = False
                 Me.Invalidate()
             Finally

@@ -5,6 +5,8 @@ Imports System.Data.SqlClient
 Namespace Library
     Friend Module Procedures
 
+        Private mlLastStamp As Long
+
         Friend Function NewCommand(ByVal asProcName As String, ByVal ParamArray aoNameValues() As Object) As SqlCommand
             Dim loCommand As New SqlCommand(asProcName) With {.CommandType = CommandType.StoredProcedure}
             For i As Integer = 0 To aoNameValues.Length - 2 Step 2
@@ -80,14 +82,11 @@ Namespace Library
                         loRow.Delete()
                     Next
                 Case "GridCtrlLblSave", "SaveBbrmainCtrlb"
-                    ' Saving gives the row a timestamp newer than every other caption's.
+                    ' Saving gives the row a timestamp newer than any given before, as a row version.
+                    mlLastStamp = Math.Max(mlLastStamp + 1, Date.UtcNow.Ticks)
                     Dim liFirstText As Integer = If(aoCommand.CommandText = "GridCtrlLblSave", 1, 2)
-                    Dim llStamp As Long = 0
-                    For Each loRow As DataRow In FindRows(CaptionTable())
-                        If DataStore.Text(loRow, "CTLB_TimeStamp") <> "" Then llStamp = Math.Max(llStamp, CLng(DataStore.Text(loRow, "CTLB_TimeStamp")))
-                    Next
                     CaptionTable().Rows.Add(If(liFirstText = 1, "SP", "Bbrmain"), "", Value(aoCommand, 0), Value(aoCommand, liFirstText), _
-                                            Value(aoCommand, liFirstText + 1), Value(aoCommand, liFirstText + 2), CStr(llStamp + 1))
+                                            Value(aoCommand, liFirstText + 1), Value(aoCommand, liFirstText + 2), CStr(mlLastStamp))
                 Case "GridLdlSeqSave", "GridLdlSeqDelete"
                     For Each loRow As DataRow In FindRows(TemplateTable(), "CGSQ_CommandText", CStr(Value(aoCommand, 0)), "CGSQ_EmplCode", CStr(Value(aoCommand, 1)))
                         loRow.Delete()

@@ -67,3 +67,50 @@ Public Module Helpers
     End Function
 
 End Module
+
+''' <summary>
+''' Answers the dialogs a control opens, as a user would.
+''' </summary>
+Public Module Dialogs
+
+    ''' <summary>
+    ''' Runs aoOpen, which shows a dialog of type T, and meanwhile answers it with aoAnswer; the
+    ''' dialog is closed if the answer leaves it open.
+    ''' </summary>
+    Public Sub Answer(Of T As System.Windows.Forms.Form)(ByVal aoOpen As Action, ByVal aoAnswer As Action(Of T))
+        Dim loError As Exception = Nothing
+        Dim lbAnswered As Boolean = False
+        Dim loTimer As New Timer With {.Interval = 100}
+        AddHandler loTimer.Tick, Sub()
+                                     Dim loForm As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible)
+                                     If loForm Is Nothing Then Return
+                                     loTimer.Stop()
+                                     lbAnswered = True
+                                     Try
+                                         aoAnswer(loForm)
+                                     Catch ex As Exception
+                                         loError = ex
+                                     End Try
+                                     ' A box the dialog raised itself, such as Mono's "no printers" error, is
+                                     ' closed before the dialog.
+                                     For Each loOther As System.Windows.Forms.Form In Application.OpenForms.Cast(Of System.Windows.Forms.Form)().Reverse().ToList()
+                                         If loOther IsNot loForm AndAlso loOther.Modal Then loOther.Close()
+                                     Next
+                                     If loForm.Visible Then loForm.Close()
+                                 End Sub
+        loTimer.Start()
+        Try
+            aoOpen()
+        Finally
+            loTimer.Stop()
+            loTimer.Dispose()
+        End Try
+        If loError IsNot Nothing Then Throw New Exception("The answer failed: " & loError.Message, loError)
+        Assert.True(lbAnswered, GetType(T).Name & " was not shown")
+    End Sub
+
+    Public Sub Click(ByVal aoButton As System.Windows.Forms.Button)
+        aoButton.PerformClick()
+    End Sub
+
+End Module
