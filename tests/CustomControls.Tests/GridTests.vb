@@ -114,16 +114,24 @@ Public Class GridTests
         Assert.False(LoadedGrid().RootTable.Columns("Name").Visible)
 
         Press(grd, Keys.F3)
+        SaveCaptions("0~Code~Y|1~Name~Y|", "0~編號~Y|", "0~编号~Y|")
+        Try
+            App.LastMsgCode = ""
+            Dim loAfter As CustomControls.GridEX = LoadedGrid()
+            Assert.Equal("GRIDROLLBK", App.LastMsgCode)
+            Assert.Empty(loAfter.RootTable.Groups)
+            Assert.Equal("", CtrlGridSeq.GetString("OrderList", "E1", GridTemplateType.DefaultVisibleColumn))
+        Finally
+            SaveCaptions("0~Code~Y|2~Amount~Y|", "0~編號~Y|2~金額~Y|", "0~编号~Y|2~金额~Y|")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Stores OrderList's captions as the caption editor does, and reloads them.
+    ''' </summary>
+    Private Shared Sub SaveCaptions(ByVal asEnglish As String, ByVal asBig5 As String, ByVal asSimplified As String)
         App.RunSQL(SP04.Getsqlcommand("GridCtrlLblDel", "OrderList"), Nothing, True)
-        App.RunSQL(SP04.Getsqlcommand("GridCtrlLblSave", "OrderList", "0~Code~Y|1~Name~Y|", "0~編號~Y|", "0~编号~Y|"), Nothing, True)
-        XMLLoader.Write("CtrlLbl")
-        CtrlLbl.Load()
-        App.LastMsgCode = ""
-        Dim loAfter As CustomControls.GridEX = LoadedGrid()
-        Assert.Equal("GRIDROLLBK", App.LastMsgCode)
-        Assert.Empty(loAfter.RootTable.Groups)
-        Assert.Equal("", CtrlGridSeq.GetString("OrderList", "E1", GridTemplateType.DefaultVisibleColumn))
-        App.RunSQL(SP04.Getsqlcommand("GridCtrlLblSave", "OrderList", "0~Code~Y|2~Amount~Y|", "0~編號~Y|2~金額~Y|", "0~编号~Y|2~金额~Y|"), Nothing, True)
+        App.RunSQL(SP04.Getsqlcommand("GridCtrlLblSave", "OrderList", asEnglish, asBig5, asSimplified), Nothing, True)
         XMLLoader.Write("CtrlLbl")
         CtrlLbl.Load()
     End Sub
