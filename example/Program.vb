@@ -10,7 +10,7 @@ Namespace Example
             Library.Login.LangSeqNum = If(asArgs.Length > 0, CInt(asArgs(0)), 1)
             Library.App.RuntimeFlag = True
             Application.EnableVisualStyles()
-            Application.Run(New MainForm())
+            Application.Run(New frmExample())
         End Sub
     End Module
 End Namespace

@@ -129,7 +129,7 @@ Public Class GridTests
     ''' <summary>
     ''' Stores OrderList's captions as the caption editor does, and reloads them.
     ''' </summary>
-    Private Shared Sub SaveCaptions(ByVal asEnglish As String, ByVal asBig5 As String, ByVal asSimplified As String)
+    Friend Shared Sub SaveCaptions(ByVal asEnglish As String, ByVal asBig5 As String, ByVal asSimplified As String)
         App.RunSQL(SP04.Getsqlcommand("GridCtrlLblDel", "OrderList"), Nothing, True)
         App.RunSQL(SP04.Getsqlcommand("GridCtrlLblSave", "OrderList", asEnglish, asBig5, asSimplified), Nothing, True)
         XMLLoader.Write("CtrlLbl")

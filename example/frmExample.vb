@@ -1,9 +1,9 @@
 Namespace Example
     ''' <summary>
-    ''' One window with the library's controls, their captions loaded on Load.
+    ''' One window with the library's controls; the form loads their captions on Load.
     ''' </summary>
-    Public Class MainForm
-        Inherits System.Windows.Forms.Form
+    Public Class frmExample
+        Inherits CustomControls.Form
 
         Private lblCode As New CustomControls.Label With {.Name = "lblCode", .Location = New Point(12, 15), .AutoSize = True}
         Private txtCode As New CustomControls.Textbox With {.Name = "txtCode", .Location = New Point(120, 12), .Mandatory = True}
@@ -20,26 +20,25 @@ Namespace Example
         Private meaLocation As New CustomControls.MaskedEdita With {.Name = "meaLocation", .Location = New Point(360, 72), .Mandatory = True}
         Private calDue As New CustomControls.CalendarCombo With {.Name = "calDue", .Location = New Point(360, 102), .Width = 130, .Mandatory = True}
         Private bbrMain As New CustomControls.ButtonBar With {.Name = "bbrMain", .Location = New Point(360, 140), .Size = New Size(130, 150)}
+        Private grdOrders As New CustomControls.GridEX With {.Name = "grdOrders", .Location = New Point(12, 340), .Size = New Size(486, 180)}
 
         Public Sub New()
             Me.Name = "frmExample"
-            Me.ClientSize = New Size(510, 340)
+            Me.ClientSize = New Size(510, 530)
             gpbType.Controls.AddRange(New Control() {rdbRetail, rdbTrade})
             tabMain.TabPages.Add(New CustomControls.TabPage())
             tabMain.TabPages.Add(New CustomControls.TabPage())
             tabMain.TabPages(0).Controls.Add(lstColour)
             tabMain.TabPages(1).Controls.Add(tvwMenu)
-            Me.Controls.AddRange(New Control() {lblCode, txtCode, chkActive, gpbType, tabMain, btnSave, numQty, mskCust, meaLocation, calDue, bbrMain})
+            Me.Controls.AddRange(New Control() {lblCode, txtCode, chkActive, gpbType, tabMain, btnSave, numQty, mskCust, meaLocation, calDue, bbrMain, grdOrders})
             bbrMain.Groups.Add("Sales").Items.Add("Order")
             bbrMain.Groups(0).Items.Add("Invoice")
             bbrMain.Groups.Add("Stock").Items.Add("Count")
         End Sub
 
-        Private Sub MainForm_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
-            Me.Text = Library.CtrlLbl.GetCaption(Me.Name, Me.Tag, Me.Name)
-            lblCode.LoadCaption() : chkActive.LoadCaption() : gpbType.LoadCaption()
-            rdbRetail.LoadCaption() : rdbTrade.LoadCaption() : tabMain.LoadCaption() : btnSave.LoadCaption()
-            bbrMain.LoadCaption()
+        Private Sub frmExample_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
+            grdOrders.FilterOn = True
+            grdOrders.Load(Library.App.GetDataSet(Library.SP04.Getsqlcommand("OrderList")))
             meaLocation.SetText("")
             calDue.SetValue(Date.Today)
 
