@@ -21,16 +21,22 @@ Namespace Example
         Private calDue As New CustomControls.CalendarCombo With {.Name = "calDue", .Location = New Point(360, 102), .Width = 130, .Mandatory = True}
         Private bbrMain As New CustomControls.ButtonBar With {.Name = "bbrMain", .Location = New Point(360, 140), .Size = New Size(130, 150)}
         Private grdOrders As New CustomControls.GridEX With {.Name = "grdOrders", .Location = New Point(12, 340), .Size = New Size(486, 180)}
+        Private mccColour As New CustomControls.MultiColumnCombo With {.Name = "mccColour", .Location = New Point(12, 530), .Width = 100, .Mandatory = True}
+        Private txtColour As New CustomControls.Textbox With {.Name = "txtColour", .Location = New Point(120, 530), .Width = 80, .ReadOnly = True}
+        Private tbcItem As New CustomControls.TextboxCombo With {.Name = "tbcItem", .Location = New Point(210, 530), .SearchType = Library.EnumSearchType.ItemSearch}
+        Private txtItem As New CustomControls.Textbox With {.Name = "txtItem", .Location = New Point(210, 560), .Width = 120, .ReadOnly = True}
+        Private tcbCustomer As New CustomControls.TCombo With {.Name = "tcbCustomer", .Location = New Point(360, 530)}
+        Private txtCustomer As New CustomControls.Textbox With {.Name = "txtCustomer", .Location = New Point(360, 560), .Width = 120, .ReadOnly = True}
 
         Public Sub New()
             Me.Name = "frmExample"
-            Me.ClientSize = New Size(510, 530)
+            Me.ClientSize = New Size(510, 600)
             gpbType.Controls.AddRange(New Control() {rdbRetail, rdbTrade})
             tabMain.TabPages.Add(New CustomControls.TabPage())
             tabMain.TabPages.Add(New CustomControls.TabPage())
             tabMain.TabPages(0).Controls.Add(lstColour)
             tabMain.TabPages(1).Controls.Add(tvwMenu)
-            Me.Controls.AddRange(New Control() {lblCode, txtCode, chkActive, gpbType, tabMain, btnSave, numQty, mskCust, meaLocation, calDue, bbrMain, grdOrders})
+            Me.Controls.AddRange(New Control() {lblCode, txtCode, chkActive, gpbType, tabMain, btnSave, numQty, mskCust, meaLocation, calDue, bbrMain, grdOrders, mccColour, txtColour, tbcItem, txtItem, tcbCustomer, txtCustomer})
             bbrMain.Groups.Add("Sales").Items.Add("Order")
             bbrMain.Groups(0).Items.Add("Invoice")
             bbrMain.Groups.Add("Stock").Items.Add("Count")
@@ -39,6 +45,17 @@ Namespace Example
         Private Sub frmExample_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
             grdOrders.FilterOn = True
             grdOrders.Load(Library.App.GetDataSet(Library.SP04.Getsqlcommand("OrderList")))
+
+            mccColour.LoadComboData(Library.App.GetDataSet(Library.SP04.Getsqlcommand("ColourList")), "CODE", "CODE")
+            mccColour.AddRefControl(txtColour, "Desc_", True)
+            tbcItem.SearchForm = New frmSearch("ItemSearchOne")
+            tbcItem.AddRefControl(txtItem, "Desc")
+            AddHandler tbcItem.SelectedValue, Sub(s, ev) tbcItem.UpdateRefControl()
+            Dim loCustomer As New SqlClient.SqlCommand("CustomerGet") With {.CommandType = CommandType.StoredProcedure}
+            loCustomer.Parameters.AddWithValue("@Code", "")
+            tcbCustomer.LoadControl(New frmSearch("CustomerGet"), Library.EnumComboType.ecmDefault, "Name_", "Code", loCustomer, "@Code")
+            tcbCustomer.AddRefControl(txtCustomer, "Name_" & Library.Login.LangSeqNum)
+            AddHandler tcbCustomer.Validated, Sub(s, ev) tcbCustomer.UpdateRefControl()
             meaLocation.SetText("")
             calDue.SetValue(Date.Today)
 

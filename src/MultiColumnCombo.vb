@@ -522,7 +522,7 @@ Public Class MultiColumnCombo
                             Case "CalendarCombo"
                                 With CType(moRefControl(liCount).Ctrl, CalendarCombo)
                                     If Me.DropDownList.GetValue(moRefControl(liCount).BindColumnName) Is System.DBNull.Value Then
-                                        .Value = CDate("")
+                                        .BindableValue = System.DBNull.Value
                                     Else
                                         .Value = CDate(Me.DropDownList.GetValue(moRefControl(liCount).BindColumnName))
                                     End If
@@ -531,7 +531,7 @@ Public Class MultiColumnCombo
                                     If .DataBindings.Count > 0 Then
                                         Dim loDRV As DataRowView
                                         loDRV = CType(.DataBindings.Item(0).DataSource, DataRowView)
-                                        loDRV.Item(.DataBindings.Item(0).BindingMemberInfo.BindingField) = .Value
+                                        loDRV.Item(.DataBindings.Item(0).BindingMemberInfo.BindingField) = .BindableValue
                                     End If
 
                                 End With

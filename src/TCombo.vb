@@ -375,13 +375,13 @@ Public Class TCombo
                     Case "CalendarCombo"
                         Dim loCombo As CalendarCombo = CType(loRefCtrl.Ctrl, CalendarCombo)
                         If mSelectedRow(loRefCtrl.BindColumnName) Is DBNull.Value Then
-                            loCombo.Value = CDate("")
+                            loCombo.BindableValue = DBNull.Value
                         Else
                             loCombo.Value = CDate(mSelectedRow(loRefCtrl.BindColumnName))
                         End If
                         If loCombo.DataBindings.Count > 0 Then
                             Dim oDataRow As DataRowView = CType(loCombo.DataBindings(0).DataSource, DataRowView)
-                            oDataRow(loCombo.DataBindings(0).BindingMemberInfo.BindingField) = loCombo.Value
+                            oDataRow(loCombo.DataBindings(0).BindingMemberInfo.BindingField) = loCombo.BindableValue
                         End If
                 End Select
             Next liInd
@@ -458,7 +458,7 @@ Public Class TCombo
                         loCombo.Value = ""
                         If loCombo.DataBindings.Count > 0 Then
                             Dim oDataRow As DataRowView = CType(loCombo.DataBindings(0).DataSource, DataRowView)
-                            oDataRow(loCombo.DataBindings(0).BindingMemberInfo.BindingField) = loCombo.Text
+                            oDataRow(loCombo.DataBindings(0).BindingMemberInfo.BindingField) = loCombo.Value
                         End If
                     Case "TCombo"
                         Dim loCombo As TCombo = CType(loRefCtrl.Ctrl, TCombo)
