@@ -537,6 +537,20 @@ Namespace Janus.Windows.GridEX
                 ShowGroupByBox()
             End Set
         End Property
+        ''' <summary>
+        ''' Applies a layout: one that LayoutData gave, or a designer layout, of which AllowEdit and
+        ''' GroupByBoxVisible are read.
+        ''' </summary>
+        Public Sub LoadLayout(ByVal aoLayout As GridEXLayout)
+            If aoLayout Is Nothing OrElse String.IsNullOrEmpty(aoLayout.LayoutString) Then Return
+            Dim loLayout As XElement = XElement.Parse(aoLayout.LayoutString)
+            If loLayout.Name = "Layout" Then
+                LayoutData = aoLayout.LayoutString
+                Return
+            End If
+            If loLayout.Element("AllowEdit") IsNot Nothing Then AllowEdit = If(CBool(loLayout.Element("AllowEdit").Value), InheritableBoolean.True, InheritableBoolean.False)
+            If loLayout.Element("GroupByBoxVisible") IsNot Nothing Then GroupByBoxVisible = CBool(loLayout.Element("GroupByBoxVisible").Value)
+        End Sub
 #End Region
 
 #Region " Field chooser "

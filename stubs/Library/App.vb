@@ -28,9 +28,31 @@ Namespace Library
         ''' </summary>
         Public Function GetDataSet(ByVal aoCommand As SqlCommand) As CustDataSet
             Dim loSet As New CustDataSet With {.SqlCommand = aoCommand}
-            loSet.Tables.Add(Procedures.Query(aoCommand))
+            For Each loTable As DataTable In Procedures.Results(aoCommand)
+                If loSet.Tables.Contains(loTable.TableName) Then loTable.TableName &= "." & loSet.Tables.Count
+                loSet.Tables.Add(loTable)
+            Next
             Return loSet
         End Function
+
+        ''' <summary>
+        ''' Runs a query procedure and adds its results, in order, to the named tables of the data
+        ''' set, which it neither clears nor replaces.
+        ''' </summary>
+        Public Sub FillData(ByVal aoCommand As SqlCommand, ByVal aoDataSet As DataSet, ByVal ParamArray asTableNames() As String)
+            Dim loResults As List(Of DataTable) = Procedures.Results(aoCommand)
+            For i As Integer = 0 To Math.Min(asTableNames.Length, loResults.Count) - 1
+                Dim loTarget As DataTable = aoDataSet.Tables(asTableNames(i))
+                For Each loSource As DataRow In loResults(i).Rows
+                    Dim loRow As DataRow = loTarget.NewRow()
+                    For Each loColumn As DataColumn In loTarget.Columns
+                        If loSource.Table.Columns.Contains(loColumn.ColumnName) AndAlso DataStore.Text(loSource, loColumn.ColumnName) <> "" Then loRow(loColumn) = loSource(loColumn.ColumnName)
+                    Next
+                    loTarget.Rows.Add(loRow)
+                Next
+                loTarget.AcceptChanges()
+            Next
+        End Sub
 
         ''' <summary>
         ''' Runs a saving or deleting procedure; True when done, and a failure throws.

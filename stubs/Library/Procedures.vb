@@ -61,6 +61,25 @@ Namespace Library
             Return Copy(loTable, loRows.ToArray(), aoCommand.CommandText)
         End Function
 
+        ''' <summary>
+        ''' Every result of a query procedure: the first, then the stand-in tables named
+        ''' procedure.2, procedure.3 and so on, each filtered the same way.
+        ''' </summary>
+        Friend Function Results(ByVal aoCommand As SqlCommand) As List(Of DataTable)
+            Dim loResults As New List(Of DataTable) From {Query(aoCommand)}
+            If aoCommand Is Nothing Then Return loResults
+            Dim lsProcName As String = aoCommand.CommandText
+            Do While DataStore.Data.Tables.Contains(lsProcName & "." & (loResults.Count + 1))
+                aoCommand.CommandText = lsProcName & "." & (loResults.Count + 1)
+                Try
+                    loResults.Add(Query(aoCommand))
+                Finally
+                    aoCommand.CommandText = lsProcName
+                End Try
+            Loop
+            Return loResults
+        End Function
+
         Private Function Copy(ByVal aoTable As DataTable, ByVal aoRows() As DataRow, ByVal asName As String) As DataTable
             Dim loResult As DataTable = aoTable.Clone()
             loResult.TableName = asName
