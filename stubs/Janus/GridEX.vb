@@ -471,10 +471,6 @@ Namespace Janus.Windows.GridEX
             Return RootTable.Columns.Where(Function(c) c.Visible).OrderBy(Function(c) c.Position).ThenBy(Function(c) c.Index).ToList()
         End Function
 
-        Friend Sub RefreshColumns()
-            RefreshView()
-        End Sub
-
         ''' <summary>
         ''' Shows the columns, the filter row and the rows again.
         ''' </summary>

@@ -229,7 +229,7 @@ Namespace Janus.Windows.GridEX
             End Get
             Set(ByVal Value As String)
                 msCaption = If(Value, "")
-                Table.Grid.RefreshColumns()
+                Table.Grid.RefreshView()
             End Set
         End Property
         Public Property Visible() As Boolean
@@ -238,7 +238,7 @@ Namespace Janus.Windows.GridEX
             End Get
             Set(ByVal Value As Boolean)
                 mbVisible = Value
-                Table.Grid.RefreshColumns()
+                Table.Grid.RefreshView()
             End Set
         End Property
         ''' <summary>
@@ -250,7 +250,7 @@ Namespace Janus.Windows.GridEX
             End Get
             Set(ByVal Value As Integer)
                 miWidth = Value
-                Table.Grid.RefreshColumns()
+                Table.Grid.RefreshView()
             End Set
         End Property
         ''' <summary>
@@ -262,7 +262,7 @@ Namespace Janus.Windows.GridEX
             End Get
             Set(ByVal Value As Integer)
                 miPosition = Value
-                Table.Grid.RefreshColumns()
+                Table.Grid.RefreshView()
             End Set
         End Property
         Public Property FormatString() As String
@@ -271,7 +271,7 @@ Namespace Janus.Windows.GridEX
             End Get
             Set(ByVal Value As String)
                 msFormatString = If(Value, "")
-                Table.Grid.RefreshColumns()
+                Table.Grid.RefreshView()
             End Set
         End Property
         ''' <summary>

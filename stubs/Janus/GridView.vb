@@ -50,7 +50,6 @@ Namespace Janus.Windows.GridEX
                 Next
                 Me.RowCount = If(Me.Columns.Count = 0, 0, moGrid.RowCount + Offset)
                 If Offset = 1 AndAlso Me.RowCount > 0 Then Me.Rows(0).DefaultCellStyle.BackColor = Color.LightYellow
-                Me.ReadOnly = False
                 Me.Invalidate()
             Finally
                 mbRebuilding = False
