@@ -4,7 +4,7 @@ Namespace Janus.Windows.ButtonBar
     Public Class ButtonBar
         Inherits System.Windows.Forms.Control
 
-        Public ReadOnly Groups As New ButtonBarGroupCollection(Me)
+        Public ReadOnly Groups As New ButtonBarCollection(Of ButtonBarGroup)(Me, Function(b, k, i) New ButtonBarGroup(b, k, i))
 
         Protected Overrides Sub OnLayout(ByVal levent As LayoutEventArgs)
             MyBase.OnLayout(levent)
@@ -62,11 +62,11 @@ Namespace Janus.Windows.ButtonBar
 
     Public Class ButtonBarGroup
         Inherits ButtonBarEntry
-        Public ReadOnly Items As ButtonBarItemCollection
+        Public ReadOnly Items As ButtonBarCollection(Of ButtonBarItem)
 
         Friend Sub New(ByVal aoBar As ButtonBar, ByVal asKey As String, ByVal aiIndex As Integer)
             MyBase.New(aoBar, asKey, aiIndex)
-            Items = New ButtonBarItemCollection(aoBar)
+            Items = New ButtonBarCollection(Of ButtonBarItem)(aoBar, Function(b, k, i) New ButtonBarItem(b, k, i))
         End Sub
     End Class
 
@@ -78,37 +78,25 @@ Namespace Janus.Windows.ButtonBar
         End Sub
     End Class
 
-    Public Class ButtonBarGroupCollection
-        Inherits System.Collections.ObjectModel.ReadOnlyCollection(Of ButtonBarGroup)
+    ''' <summary>
+    ''' The groups of a bar, or the items of a group, in the order they were added.
+    ''' </summary>
+    Public Class ButtonBarCollection(Of T As ButtonBarEntry)
+        Inherits System.Collections.ObjectModel.ReadOnlyCollection(Of T)
         Private ReadOnly moBar As ButtonBar
+        Private ReadOnly moCreate As Func(Of ButtonBar, String, Integer, T)
 
-        Friend Sub New(ByVal aoBar As ButtonBar)
-            MyBase.New(New List(Of ButtonBarGroup))
+        Friend Sub New(ByVal aoBar As ButtonBar, ByVal aoCreate As Func(Of ButtonBar, String, Integer, T))
+            MyBase.New(New List(Of T))
             moBar = aoBar
+            moCreate = aoCreate
         End Sub
 
-        Public Function Add(ByVal asKey As String) As ButtonBarGroup
-            Dim loGroup As New ButtonBarGroup(moBar, asKey, Count)
-            Items.Add(loGroup)
+        Public Function Add(ByVal asKey As String) As T
+            Dim loEntry As T = moCreate(moBar, asKey, Count)
+            Items.Add(loEntry)
             moBar.PerformLayout()
-            Return loGroup
-        End Function
-    End Class
-
-    Public Class ButtonBarItemCollection
-        Inherits System.Collections.ObjectModel.ReadOnlyCollection(Of ButtonBarItem)
-        Private ReadOnly moBar As ButtonBar
-
-        Friend Sub New(ByVal aoBar As ButtonBar)
-            MyBase.New(New List(Of ButtonBarItem))
-            moBar = aoBar
-        End Sub
-
-        Public Function Add(ByVal asKey As String) As ButtonBarItem
-            Dim loItem As New ButtonBarItem(moBar, asKey, Count)
-            Items.Add(loItem)
-            moBar.PerformLayout()
-            Return loItem
+            Return loEntry
         End Function
     End Class
 End Namespace

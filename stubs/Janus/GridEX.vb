@@ -186,8 +186,8 @@ Namespace Janus.Windows.GridEX
                     If moRows(i).RowType = RowType.Record Then RaiseEvent FormattingRow(Me, New RowLoadEventArgs(moRows(i)))
                 Next
             End If
-            If miRow >= moRows.Count OrElse (miRow < 0 AndAlso miRow <> FilterRowPosition) Then miRow = If(moRows.Count > 0, 0, -3)
-            If miRow = FilterRowPosition AndAlso meFilterMode = FilterMode.None Then miRow = If(moRows.Count > 0, 0, -3)
+            If miRow >= moRows.Count OrElse (miRow < 0 AndAlso miRow <> FilterRowPosition) Then miRow = FirstRow()
+            If miRow = FilterRowPosition AndAlso meFilterMode = FilterMode.None Then miRow = FirstRow()
             RefreshView()
         End Sub
 
@@ -266,8 +266,15 @@ Namespace Janus.Windows.GridEX
             Return moRows.Where(Function(r) r.RowType = RowType.Record).ToArray()
         End Function
 
+        ''' <summary>
+        ''' The first row's index, or -3 when no row is shown.
+        ''' </summary>
+        Private Function FirstRow() As Integer
+            Return If(moRows.Count > 0, 0, -3)
+        End Function
+
         Public Sub MoveFirst()
-            Row = If(moRows.Count > 0, 0, -3)
+            Row = FirstRow()
         End Sub
 
         ''' <summary>
@@ -319,7 +326,7 @@ Namespace Janus.Windows.GridEX
             End Get
             Set(ByVal Value As FilterMode)
                 meFilterMode = Value
-                If Value = FilterMode.None AndAlso miRow = FilterRowPosition Then miRow = If(moRows.Count > 0, 0, -3)
+                If Value = FilterMode.None AndAlso miRow = FilterRowPosition Then miRow = FirstRow()
                 RefreshView()
             End Set
         End Property
