@@ -350,44 +350,8 @@ Public Class GridEXa
 	Public Sub Reload()
 		Dim iRow As Integer = Me.Row
 
-		If Not IsNothing(mDataSet) AndAlso
-		  mDataSet.Tables.Contains(DataMember) AndAlso
-		  Not IsNothing(mSqlCommand) Then
-			Dim oDataTable As System.Data.DataTable
-			oDataTable = mDataSet.Tables(DataMember)
-
-			Select Case oDataTable.ChildRelations.Count
-				Case 0
-					mDataSet.Tables(oDataTable.TableName).Clear()
-					Library.App.FillData(mSqlCommand, mDataSet, oDataTable.TableName)
-					Me.fsuInitGrid()
-					Me.fsuSetColumnAutoResize()
-
-				' Here one relation clears and fills only the parent and its child, never a
-				' grandchild table.
-				Case 1
-					mDataSet.Tables(oDataTable.ChildRelations(0).ChildTable.TableName).Clear()
-					mDataSet.Tables(oDataTable.TableName).Clear()
-					Library.App.FillData(mSqlCommand, mDataSet, _
-						oDataTable.TableName, _
-						oDataTable.ChildRelations(0).ChildTable.TableName)
-					Me.fsuInitGrid()
-					Me.fsuSetColumnAutoResize()
-
-				Case 2
-					mDataSet.Tables(oDataTable.ChildRelations(1).ChildTable.TableName).Clear()
-					mDataSet.Tables(oDataTable.ChildRelations(0).ChildTable.TableName).Clear()
-					mDataSet.Tables(oDataTable.TableName).Clear()
-					Library.App.FillData(mSqlCommand, mDataSet, _
-						oDataTable.TableName, _
-						oDataTable.ChildRelations(0).ChildTable.TableName, _
-						oDataTable.ChildRelations(1).ChildTable.TableName)
-					Me.fsuInitGrid()
-					Me.fsuSetColumnAutoResize()
-			End Select
-
-			oDataTable = Nothing
-		End If
+		' The stored command refills the same tables as Load does.
+		Me.Load(mSqlCommand)
 
 		' The saved row is kept only while it is still in range; a saved row of 5 after a reload
 		' that returns 3 rows moves to row 0.

@@ -83,10 +83,16 @@ Public Class GridEXaTests
 
     <Fact>
     Public Sub ReloadAndFindRow_KeepOrFindTheRow()
-        Dim grd As CustomControls.GridEXa = Loaded(Sales(False))
+        Dim loSet As DataSet = Sales(True)
+        Dim grd As CustomControls.GridEXa = Loaded(loSet)
+        loSet.Tables("Orders").Rows.Add("S9", "New", 1)
+        loSet.Tables("Lines").Rows.Add("S9", 9)
+        loSet.Tables("Notes").Rows.Add(9, "new")
         grd.Row = 2
         GridTests.Press(grd, Keys.F5)
-        Assert.Equal(4, grd.RowCount)
+        Assert.Equal(New String() {"S1", "S2", "S3", "S4"}, Codes(grd))
+        Assert.Equal(New Integer() {1, 2, 3}, (From r As DataRow In loSet.Tables("Lines").Rows Select CInt(r("Line"))).ToArray())
+        Assert.Equal(New String() {"n1", "n3"}, (From r As DataRow In loSet.Tables("Notes").Rows Select CStr(r("Note"))).ToArray())
         Assert.Equal("S3", grd.GetValue("Code"))
 
         Dim loFind As New FindCriteria
