@@ -27,16 +27,18 @@ Namespace Example
         Private txtItem As New CustomControls.Textbox With {.Name = "txtItem", .Location = New Point(210, 560), .Width = 120, .ReadOnly = True}
         Private tcbCustomer As New CustomControls.TCombo With {.Name = "tcbCustomer", .Location = New Point(360, 530)}
         Private txtCustomer As New CustomControls.Textbox With {.Name = "txtCustomer", .Location = New Point(360, 560), .Width = 120, .ReadOnly = True}
+        ' Its list is the Colours table of the SQL Server stand-in's sample database (see README).
+        Private ccbColour As New CustomControls.CustomComboBox With {.Name = "ccbColour", .Location = New Point(12, 595), .ListBoxDataSource = "Sample", .ListBoxTable = "Colours"}
 
         Public Sub New()
             Me.Name = "frmExample"
-            Me.ClientSize = New Size(510, 600)
+            Me.ClientSize = New Size(510, 700)
             gpbType.Controls.AddRange(New Control() {rdbRetail, rdbTrade})
             tabMain.TabPages.Add(New CustomControls.TabPage())
             tabMain.TabPages.Add(New CustomControls.TabPage())
             tabMain.TabPages(0).Controls.Add(lstColour)
             tabMain.TabPages(1).Controls.Add(tvwMenu)
-            Me.Controls.AddRange(New Control() {lblCode, txtCode, chkActive, gpbType, tabMain, btnSave, numQty, mskCust, meaLocation, calDue, bbrMain, grdOrders, mccColour, txtColour, tbcItem, txtItem, tcbCustomer, txtCustomer})
+            Me.Controls.AddRange(New Control() {lblCode, txtCode, chkActive, gpbType, tabMain, btnSave, numQty, mskCust, meaLocation, calDue, bbrMain, grdOrders, mccColour, txtColour, tbcItem, txtItem, tcbCustomer, txtCustomer, ccbColour})
             bbrMain.Groups.Add("Sales").Items.Add("Order")
             bbrMain.Groups(0).Items.Add("Invoice")
             bbrMain.Groups.Add("Stock").Items.Add("Count")

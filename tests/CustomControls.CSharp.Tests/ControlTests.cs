@@ -11,7 +11,7 @@ public class ControlTests
 {
 	const int WM_KEYDOWN = 256, WM_CHAR = 258;
 
-	static object Call(object target, string method, params object[] args)
+	internal static object Call(object target, string method, params object[] args)
 	{
 		for (Type t = target.GetType(); t != null; t = t.BaseType)
 		{
