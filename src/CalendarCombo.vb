@@ -17,7 +17,7 @@ Public Class CalendarCombo
         InitializeComponent()
 
         'Add any initialization after the InitializeComponent() call
-        If Not Me.DesignMode Then
+        If System.ComponentModel.LicenseManager.UsageMode <> System.ComponentModel.LicenseUsageMode.Designtime Then
             fsuSetdropdownlook()
 
             Me.ShowNullButton = True

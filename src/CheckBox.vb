@@ -61,7 +61,7 @@ Namespace CustomControls
 
 			'This call is required by the Windows Form Designer.
 			InitializeComponent()
-			If Not Me.DesignMode Then
+			If System.ComponentModel.LicenseManager.UsageMode <> System.ComponentModel.LicenseUsageMode.Designtime Then
 				' Attached once per instance. Changing DebugMode later does not affect controls
 				' already created.
 				fsuAddHandler()

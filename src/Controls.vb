@@ -16,9 +16,12 @@ Partial Public Class TreeView
 
 	Private Sub MouseMove_Handler(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
 		Dim loNode As CustomControls.TreeNode = GetNodeAt(e.X, e.Y)
+		' A node built from its own data has no oNode and carries the flags itself.
+		If loNode IsNot Nothing AndAlso loNode.oNode Is Nothing Then
+			Cursor = If(loNode.IsNode AndAlso (Not Library.AccessRight.Enabled OrElse (loNode.IsGranted AndAlso loNode.IsEnable)), Cursors.Hand, Cursors.Default)
 		' Non-item nodes get the default pointer before any access check, so headings never show a
 		' hand.
-		If loNode Is Nothing OrElse Not loNode.oNode.IsNode Then
+		ElseIf loNode Is Nothing OrElse Not loNode.oNode.IsNode Then
 			Cursor = Cursors.Default
 		ElseIf Not Library.AccessRight.Enabled Then
 			Cursor = Cursors.Hand
@@ -209,8 +212,8 @@ Public Class TreeNode
 	End Property
 
 	''' <summary>
-	''' The mouse handler reads its flags from this object, not from this node's own IsNode,
-	''' IsGranted and IsEnable properties.
+	''' The mouse handler reads its flags from this object when there is one, else from this node's
+	''' own IsNode, IsGranted and IsEnable properties.
 	''' </summary>
 	Public ReadOnly Property oNode() As oNode
 		Get

@@ -6,6 +6,7 @@ Partial Class Label
         If disposing AndAlso components IsNot Nothing Then
             components.Dispose()
         End If
+        If disposing AndAlso moTimer IsNot Nothing Then moTimer.Dispose()
         MyBase.Dispose(disposing)
     End Sub
 

@@ -19,7 +19,7 @@ Public Class Label
 
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
-        If Not Me.DesignMode Then
+        If System.ComponentModel.LicenseManager.UsageMode <> System.ComponentModel.LicenseUsageMode.Designtime Then
             Call fsuAddHandler()
         End If
 
@@ -48,7 +48,7 @@ Public Class Label
             mbIsBlink = abSwitch
         End If
 
-        If moTimer Is Nothing Then moTimer = New Timers.Timer
+        If moTimer Is Nothing Then moTimer = New Timers.Timer With {.SynchronizingObject = Me}
 
         If mbIsBlink Then
             ' The text flips every 500 ms, so one show-and-hide cycle takes one second.

@@ -16,7 +16,7 @@ Partial Class MaskedEdit
 
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
-        Me.erpShowError = New System.Windows.Forms.ErrorProvider
+        Me.erpShowError = New System.Windows.Forms.ErrorProvider(Me.components)
         Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
     End Sub
     Friend WithEvents erpShowError As System.Windows.Forms.ErrorProvider

@@ -45,7 +45,7 @@ Public Class GridEXa
 		InitializeComponent()
 
 		'Add any initialization after the InitializeComponent() call
-		If Not Me.DesignMode Then
+		If System.ComponentModel.LicenseManager.UsageMode <> System.ComponentModel.LicenseUsageMode.Designtime Then
 			fsuAddHandler()
 
 			' Language 1 is English; 2 and 3 share the Chinese text; any other value keeps the

@@ -212,10 +212,10 @@ Public Class MaskedEdita
             Return
         End If
 
-        ' Checked before the mandatory rule, and reported only when all three fields fail
+        ' Checked before the mandatory rule, and reported when any of the three fields fails
         ' IsTextValid.
-        If jmeCode1.IsTextValid = False AndAlso _
-        jmeCode2.IsTextValid = False AndAlso jmeCode3.IsTextValid = False Then
+        If jmeCode1.IsTextValid = False OrElse _
+        jmeCode2.IsTextValid = False OrElse jmeCode3.IsTextValid = False Then
             Call fsuShowError(MsgText.GetText("INVALID", "", ""))
             Return
         End If

@@ -142,7 +142,7 @@ Public Class MultiColumnCombo
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
 
-        If Not Me.DesignMode Then
+        If System.ComponentModel.LicenseManager.UsageMode <> System.ComponentModel.LicenseUsageMode.Designtime Then
             Call fsuAddHandler()
         End If
     End Sub

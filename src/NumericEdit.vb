@@ -12,9 +12,9 @@ Public Class NumericEdit
         Me.InitializeComponent()
 
         'Add any initialization after the InitializeComponent() call
-        If Not Me.DesignMode Then
+        If System.ComponentModel.LicenseManager.UsageMode <> System.ComponentModel.LicenseUsageMode.Designtime Then
 
-            ' The handlers are attached here, not with Handles, so they depend on the DesignMode
+            ' The handlers are attached here, not with Handles, so they depend on the design-time
             ' check above.
             AddHandler Me.Validating, AddressOf Me.NumericEdit_Validating_Handler
             AddHandler Me.ReadOnlyChanged, AddressOf Me.NumericEdit_ReadOnlyChanged_Handler

@@ -11,7 +11,7 @@ Public Class RadioButton
         Me.InitializeComponent()
 
         'Add any initialization after the InitializeComponent() call
-        If Not Me.DesignMode Then
+        If System.ComponentModel.LicenseManager.UsageMode <> System.ComponentModel.LicenseUsageMode.Designtime Then
             Me.fsuAddHandler()
         End If
 

@@ -25,8 +25,8 @@ Partial Class Textbox
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
         Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(Textbox))
-        Me.erpShowError = New System.Windows.Forms.ErrorProvider()
-        Me.erpShowMandatory = New System.Windows.Forms.ErrorProvider()
+        Me.erpShowError = New System.Windows.Forms.ErrorProvider(Me.components)
+        Me.erpShowMandatory = New System.Windows.Forms.ErrorProvider(Me.components)
         Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
         '
         'erpShowMandatory

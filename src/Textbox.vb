@@ -91,9 +91,9 @@ Public Class Textbox
     End Sub
 
     Private Sub Textbox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.TextChanged
-        ' Text is copied into the tooltip unless the mask character is "*", so starred input is
-        ' not revealed on hover.
-        If PasswordChar.ToString <> "*" Then
+        ' Text is copied into the tooltip only when no password character masks it, so masked
+        ' input is not revealed on hover.
+        If PasswordChar = ChrW(0) AndAlso Not UseSystemPasswordChar Then
             ' reset the tooltip
             ToolTip1.SetToolTip(Me, Me.Text)
         End If

@@ -104,27 +104,38 @@ Public Class CaptionTests
     <Fact>
     Public Sub Label_Blink_FlipsTheTextAndRestoresTheCaption()
         Dim lbl As New CustomControls.Label With {.Name = "lblName", .Tag = "LBL"}
-        OnForm(lbl)
+        Dim loForm As System.Windows.Forms.Form = OnForm(lbl)
+        loForm.Show()
+        Dim loThreads As New List(Of Integer)
+        AddHandler lbl.TextChanged, Sub() loThreads.Add(Threading.Thread.CurrentThread.ManagedThreadId)
+        Dim Wait As Action(Of Func(Of Boolean), Integer) = Sub(aoUntil, aiMilliseconds)
+                                                             Dim ldUntil As Date = Now.AddMilliseconds(aiMilliseconds)
+                                                             Do While Not aoUntil() AndAlso Now < ldUntil
+                                                                 Application.DoEvents()
+                                                                 Threading.Thread.Sleep(20)
+                                                             Loop
+                                                         End Sub
         lbl.LoadCaption()
         lbl.Blink(True)
         Dim ldStart As Date = Now
-        Do While lbl.Text <> "" AndAlso (Now - ldStart).TotalSeconds < 3
-            Threading.Thread.Sleep(50)
-        Loop
+        Wait(Function() lbl.Text = "", 3000)
         Assert.Equal("", lbl.Text)
         Assert.InRange((Now - ldStart).TotalMilliseconds, 400, 1500)
-        Do While lbl.Text = "" AndAlso (Now - ldStart).TotalSeconds < 3
-            Threading.Thread.Sleep(50)
-        Loop
+        Wait(Function() lbl.Text <> "", 3000)
         Assert.Equal("Name", lbl.Text)
 
-        Do While lbl.Text <> "" AndAlso (Now - ldStart).TotalSeconds < 5
-            Threading.Thread.Sleep(50)
-        Loop
+        Wait(Function() lbl.Text = "", 3000)
         lbl.Blink()
         Assert.Equal("Name", lbl.Text)
-        Threading.Thread.Sleep(700)
+        Wait(Function() False, 700)
         Assert.Equal("Name", lbl.Text)
+        ' The timer's text changes ran on the form's own thread.
+        Assert.Equal({Threading.Thread.CurrentThread.ManagedThreadId}, loThreads.Distinct().ToArray())
+
+        ' Closing the form while the label blinks stops the timer with it.
+        lbl.Blink(True)
+        loForm.Close()
+        Assert.False(Part(Of System.Timers.Timer)(lbl, "moTimer").Enabled)
     End Sub
 
 End Class

@@ -57,6 +57,13 @@ Public Class EditTests
         txt.PasswordChar = "*"c
         txt.Text = "secret"
         Assert.Equal("", Part(Of ToolTip)(txt, "ToolTip1").GetToolTip(txt))
+        txt.PasswordChar = ChrW(&H25CF)
+        txt.Text = "dotted"
+        Assert.Equal("", Part(Of ToolTip)(txt, "ToolTip1").GetToolTip(txt))
+        txt.PasswordChar = ChrW(0)
+        txt.UseSystemPasswordChar = True
+        txt.Text = "system"
+        Assert.Equal("", Part(Of ToolTip)(txt, "ToolTip1").GetToolTip(txt))
     End Sub
 
     <Fact>

@@ -161,7 +161,8 @@ Public Class JanusEditTests
         Assert.True(loCode.HasError)
         Assert.Equal(Message("INVALID"), ErrorText(loCode))
         loCode.Text = "!!-??-FG"
-        Assert.False(loCode.HasError)
+        Assert.True(loCode.HasError)
+        Assert.Equal(Message("INVALID"), ErrorText(loCode))
         Assert.Equal(GobalConst.kgoFieldColorMandatory, loParts(2).BackColor)
 
         loCode.Text = "!!-??-##"

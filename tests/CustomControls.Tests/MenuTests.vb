@@ -64,6 +64,9 @@ Public Class MenuTests
         For Each lsCode As String In lasCodes
             tvw.Nodes.Add(loRoot.Find(lsCode).TreeNode)
         Next
+        ' A node built from its own data, with no oNode behind it.
+        Dim loOwn As New CustomControls.TreeNode("Own", 0, 0, "X01", "Own", "", "", "1", "frmOwn", "", True, "", True, True)
+        tvw.Nodes.Add(loOwn)
         Dim loForm As System.Windows.Forms.Form = OnForm(tvw)
         loForm.Show()
         Try
@@ -74,6 +77,8 @@ Public Class MenuTests
                 loCursors.Add(tvw.Cursor)
             Next
             Assert.Equal(New Cursor() {Cursors.Default, Cursors.Hand, Cursors.Hand, Cursors.Default, Cursors.Default}, loCursors.ToArray())
+            Raise(tvw, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, loOwn.Bounds.X + 2, loOwn.Bounds.Y + loOwn.Bounds.Height \ 2, 0))
+            Assert.Equal(Cursors.Hand, tvw.Cursor)
         Finally
             loForm.Close()
         End Try
