@@ -214,7 +214,7 @@ namespace CustomControls
                 }
             }
             lbxInput.Width = dropdownwidth + 20;
-            this.Width = dropdownwidth + 20;
+            if (lbxInput.Visible) this.Width = dropdownwidth + 20;
             g.Dispose();
         }
 
@@ -568,8 +568,8 @@ namespace CustomControls
             cmd.Parameters["@ListValue"].Value = lbxInput.Text;
             cmd.CommandType = CommandType.Text;
             cnn.Open();
-            cmd.ExecuteNonQuery();
-            cnn.Close();
+            try { cmd.ExecuteNonQuery(); }
+            finally { cnn.Close(); }
 
             //apply delete to dataset
             DataRow dr;
@@ -584,6 +584,8 @@ namespace CustomControls
         {
             if (e.Button == MouseButtons.Right)
             {
+                //a click below the last item selects nothing
+                if (lbxInput.TopIndex + (e.Y / lbxInput.ItemHeight) >= lbxInput.Items.Count) return;
                 lbxInput.SelectedIndex = lbxInput.TopIndex + (e.Y / lbxInput.ItemHeight);
                 if (MessageBox.Show("Delete " + lbxInput.Text + "?", "Delete Selection", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) == DialogResult.Yes)
                 {
@@ -622,6 +624,8 @@ namespace CustomControls
         //add item to control's list
         private void insertRow()
         {
+            //no list was loaded: there is no table to add to
+            if (dv.Table == null) return;
             SqlCommand cmd = cnn.CreateCommand();
 
             //add record to ListValue table
@@ -630,8 +634,8 @@ namespace CustomControls
             cmd.Parameters["@ListValue"].Value = tbxInput.Text;
             cmd.CommandType = CommandType.Text;
             cnn.Open();
-            cmd.ExecuteNonQuery();
-            cnn.Close();
+            try { cmd.ExecuteNonQuery(); }
+            finally { cnn.Close(); }
 
             //apply insert to dataset
             DataRow dr = ds.Tables[ccbdatatable].NewRow();

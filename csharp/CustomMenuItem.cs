@@ -56,7 +56,7 @@ namespace CustomControls
 			x = bounds.Left + ( leftMarginWidth - iconWidth ) / 2;
 
 			ControlPaint.DrawMenuGlyph( g, new Rectangle( x + 1, dx, iconWidth, iconWidth ), MenuGlyph.Checkmark );
-			g.DrawRectangle( new Pen( CustomMenu.selectionbordercolor ), x, dx, iconWidth, iconWidth );
+			using ( Pen p = new Pen( CustomMenu.selectionbordercolor ) ) g.DrawRectangle( p, x, dx, iconWidth, iconWidth );
 		}
 		
 		public void DrawMenuText( Graphics g, Rectangle bounds, string text, string shortcut, bool enabled, bool toplevel, DrawItemState state )
@@ -90,12 +90,14 @@ namespace CustomControls
 				fmt.FormatFlags |= StringFormatFlags.DirectionRightToLeft;
 				g.DrawString( shortcut, SystemInformation.MenuFont, tb, bounds.Width - 10, dx, fmt );
 			}
+			tb.Dispose();
+			fmt.Dispose();
 		}
 		
 		public void DrawSeparator(Graphics g, Rectangle bounds)
 		{
 			int y = bounds.Y + bounds.Height/2;
-			g.DrawLine(new Pen(SystemColors.ControlDark), bounds.X + iconWidth + 7, y, bounds.X + bounds.Width - 2, y);
+			using (Pen p = new Pen(SystemColors.ControlDark)) g.DrawLine(p, bounds.X + iconWidth + 7, y, bounds.X + bounds.Width - 2, y);
 		}
 		
 		public void DrawBackground( Graphics g, Rectangle bounds, DrawItemState state, bool toplevel, bool hasicon, bool enabled )
@@ -107,7 +109,7 @@ namespace CustomControls
 				if ( toplevel && selected )
 				{			
 					bounds.Inflate( -1, 0 );		
-					g.FillRectangle( new SolidBrush( CustomMenu.toplevelbackgroundcolor ), bounds );
+					using ( Brush br = new SolidBrush( CustomMenu.toplevelbackgroundcolor ) ) g.FillRectangle( br, bounds );
 					ControlPaint.DrawBorder3D( g, bounds.Left, bounds.Top, bounds.Width, bounds.Height, Border3DStyle.Flat, Border3DSide.Left | Border3DSide.Top | Border3DSide.Right );
 				}
 			
@@ -128,14 +130,16 @@ namespace CustomControls
 								CustomMenu.selectiongradientend, 
 								CustomMenu.selectiongradientangle );
 							g.FillRectangle( b, bounds );
+							b.Dispose();
 						}
 						else
 						{
-							g.FillRectangle( new SolidBrush( CustomMenu.selectioncolor ), bounds );
+							using ( Brush br = new SolidBrush( CustomMenu.selectioncolor ) ) g.FillRectangle( br, bounds );
 						}
 
+						using ( Pen p = new Pen( CustomMenu.selectionbordercolor ) )
 						g.DrawRectangle( 
-							new Pen( CustomMenu.selectionbordercolor ), 
+							p, 
 							bounds.X, 
 							bounds.Y, 
 							bounds.Width - 1, 
@@ -143,28 +147,28 @@ namespace CustomControls
 					}
 					else
 					{
-						g.FillRectangle( new SolidBrush( CustomMenu.leftmargincolor ), bounds );
+						using ( Brush br = new SolidBrush( CustomMenu.leftmargincolor ) ) g.FillRectangle( br, bounds );
 
 						bounds.X += leftMarginWidth;
 						bounds.Width -= leftMarginWidth;
 
-						g.FillRectangle( new SolidBrush( CustomMenu.backgroundcolor ), bounds );
+						using ( Brush br = new SolidBrush( CustomMenu.backgroundcolor ) ) g.FillRectangle( br, bounds );
 					}
 			}
 			else
 			{
 				if(toplevel == false)
 				{
-					g.FillRectangle( new SolidBrush( CustomMenu.leftmargincolor ), bounds );
+					using ( Brush br = new SolidBrush( CustomMenu.leftmargincolor ) ) g.FillRectangle( br, bounds );
 
 					bounds.X += leftMarginWidth;
 					bounds.Width -= leftMarginWidth;
 
-					g.FillRectangle( new SolidBrush( CustomMenu.backgroundcolor ), bounds );
+					using ( Brush br = new SolidBrush( CustomMenu.backgroundcolor ) ) g.FillRectangle( br, bounds );
 				}
 				else
 				{
-					g.FillRectangle( new SolidBrush( CustomMenu.toplevelbackgroundcolor ), bounds );
+					using ( Brush br = new SolidBrush( CustomMenu.toplevelbackgroundcolor ) ) g.FillRectangle( br, bounds );
 				}
 			}
 		}
@@ -194,7 +198,7 @@ namespace CustomControls
 					}
 					else
 					{
-						s += (char)key;
+						s += char.IsLetterOrDigit( (char)key ) ? ((char)key).ToString() : ((Keys)key).ToString();
 					}
 				shortcuttext = s;
 			}
@@ -252,7 +256,7 @@ namespace CustomControls
 				{
 					bounds.X += 30;
 					bounds.Width += 490;
-					g.FillRectangle( new SolidBrush( CustomMenu.backgroundcolor ), bounds );
+					using ( Brush br = new SolidBrush( CustomMenu.backgroundcolor ) ) g.FillRectangle( br, bounds );
 				}
 
 			}

@@ -58,7 +58,7 @@ namespace CustomControls
 			RectangleF textArea = new RectangleF(sbdiea.Bounds.X + 1, sbdiea.Bounds.Y + ( sbdiea.Bounds.Height - sbdiea.Font.Height ) / 2,
 				sbdiea.Bounds.Width - 2, sbdiea.Bounds.Height - ( sbdiea.Bounds.Height - sbdiea.Font.Height ) );
 
-			g.FillRectangle( new SolidBrush( statusbarpanelbackgroundcolor ), textArea ); 
+			using ( Brush b = new SolidBrush( statusbarpanelbackgroundcolor ) ) g.FillRectangle( b, textArea ); 
 			g.DrawString( Text, sbdiea.Font, SystemBrushes.ControlText, textArea, fmt );
 			DrawBorder( sbdiea );
 			fmt.Dispose();

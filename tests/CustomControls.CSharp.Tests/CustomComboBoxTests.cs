@@ -143,12 +143,27 @@ public class CustomComboBoxTests : IClassFixture<SqlServerFixture>, IDisposable
 	}
 
 	[Fact]
+	public void Enter_WithADatabaseThatFailedToLoad_KeepsTheTextAndAddsNothing()
+	{
+		var combo = new CustomComboBox { ListBoxDataSource = "Missing", ListBoxTable = "Colours" };
+		form.Controls.Add(combo);
+		Answer(() => form.Show(), DialogResult.OK);
+		combo.TextBoxText = "Pink";
+		Enter(combo);
+		Assert.Equal("Pink", combo.TextBoxText);
+	}
+
+	[Fact]
 	public void RightClick_DeletesTheValueWhenAnsweredYes()
 	{
 		CustomComboBox combo = Shown("Fruits");
 		Part<Button>(combo, "btnDropDownList").PerformClick();
 		var list = Part<ListBox>(combo, "lbxInput");
 		var onBanana = new MouseEventArgs(MouseButtons.Right, 1, 5, list.ItemHeight + 2, 0);
+
+		ControlTests.Call(list, "OnMouseUp", new MouseEventArgs(MouseButtons.Right, 1, 5, list.ItemHeight * 3 + 2, 0));
+		Assert.Equal(-1, list.SelectedIndex);
+		Assert.Equal(new[] { "Apple", "Banana", "Cherry" }, Stored("Fruits"));
 
 		Answer(() => ControlTests.Call(list, "OnMouseUp", onBanana), DialogResult.No);
 		Assert.Equal(new[] { "Apple", "Banana", "Cherry" }, Stored("Fruits"));
