@@ -75,7 +75,7 @@ Public Class GridCtrlLblEdit
 
                 OnLoadStr = String.Format("insert into [CtrlLbl]([CTLB_FormName],[CTLB_InstanceName],[CTLB_CtrlName]," _
                                              + "[CTLB_Text_1],[CTLB_Text_2],[CTLB_Text_3])" _
-                                             + " select '{0}','{1}','{2}','{3}','{4}',N'{5}';" _
+                                             + " select '{0}','{1}','{2}','{3}',N'{4}',N'{5}';" _
                                                 , "SP", "", Replace(FormName, "'", "''"), Replace(EdtName, "'", "''"), Replace(EdtBiG5Name, "'", "''"), Replace(EdtSImName, "'", "''"))
                 LogEx.AppendInfoFile(FilePath, OnLoadStr)
 

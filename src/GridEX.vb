@@ -244,7 +244,7 @@ Public Class GridEX
                 e.Handled = True
 
             Case Keys.Control Or Keys.F
-                lsCommandText = moDataSet.SqlCommand.CommandText.ToString
+                If Not moDataSet Is Nothing AndAlso Not moDataSet.SqlCommand Is Nothing Then lsCommandText = moDataSet.SqlCommand.CommandText.ToString
 
             Case Keys.Control Or Keys.Add
                 ExpandRecords()
@@ -1121,13 +1121,14 @@ Public Class GridEX
 
                         If lasGrpSeq.GetUpperBound(0) = 3 Then
                             ' Group records "table~colIndex~groupIndex~sortOrder" must come in
-                            ' ascending, consecutive table order. Groups collect until the table
-                            ' number changes. They are then added to the table numbered one less
-                            ' than the new record's, and the array restarts.
+                            ' ascending table order. Groups collect until the table number
+                            ' changes. They are then added to the table they were collected for,
+                            ' and the array restarts.
                             If CDbl((lasGrpSeq(0))) = liTableNextSeq Then
-                                ' The array grows to the larger of groupIndex and the count so
-                                ' far, so the slot exists whatever the order within a table.
-                                ReDim Preserve laloGrps(CInt(IIf(CInt(lasGrpSeq(2)) > liGrpSeq, CInt(lasGrpSeq(2)), liGrpSeq)))
+                                ' The array grows to the larger of groupIndex and its current upper
+                                ' bound and never shrinks, so the slot exists whatever the order
+                                ' within a table.
+                                ReDim Preserve laloGrps(Math.Max(CInt(lasGrpSeq(2)), If(laloGrps Is Nothing, 0, laloGrps.GetUpperBound(0))))
 
                                 laloGrp = New GridEXGroup
                                 laloGrp.Column = Me.Tables(CInt(lasGrpSeq(0))).Columns(CInt(lasGrpSeq(1)))
@@ -1135,7 +1136,7 @@ Public Class GridEX
                                 laloGrps(lasGrpSeq(2)) = laloGrp
                                 liGrpSeq = liGrpSeq + 1
                             Else
-                                Me.Tables(CInt(lasGrpSeq(0)) - 1).Groups.AddRange(laloGrps)
+                                Me.Tables(liTableNextSeq).Groups.AddRange(laloGrps)
                                 Erase laloGrps
                                 liGrpSeq = 0
 
@@ -1292,6 +1293,7 @@ Public Class GridEX
             End If
         End With
         If e.Button = Windows.Forms.MouseButtons.Right Then
+            If Not Me.ContextMenu Is Nothing Then Me.ContextMenu.Dispose()
             Me.ContextMenu = loCntxMenu
             Me.ContextMenu.Show(Me, New System.Drawing.Point(e.X, e.Y))
         End If
@@ -1351,7 +1353,8 @@ Public Class GridEX
 
     Private Sub fsuFunctionKeyEventF3_Click()
 
-        If Not Me.DataSource Is Nothing Then
+        ' A template is kept per command, so a data set without one has none to save.
+        If Not Me.DataSource Is Nothing AndAlso Not moDataSet.SqlCommand Is Nothing Then
             If Library.App.ShowMsgBox("CFIRMSAVTP", "", "") = MsgBoxResult.Yes Then
                 ' CtrlGridSeq is reloaded afterwards so later template reads see the saved record.
                 Call SaveGridLdlSeq()
@@ -1364,7 +1367,7 @@ Public Class GridEX
 
     Private Sub fsuFunctionKeyEventF4_Click()
 
-        If Not Me.DataSource Is Nothing Then
+        If Not Me.DataSource Is Nothing AndAlso Not moDataSet.SqlCommand Is Nothing Then
             If Library.App.ShowMsgBox("CFIRMDELTP", "", "") = MsgBoxResult.Yes Then
                 DelGridLdlSeq()
             End If
@@ -1728,7 +1731,8 @@ Public Class GridEX
                 lssub = lsSimText
         End Select
         lsseq = CStr(seq) & "~"
-        i = InStr(lssub, lsseq)
+        ' Matched after a "|" or at the start, so "3~" is not found inside "13~" or "Box3~".
+        i = InStr("|" & lssub, "|" & lsseq)
         If i = 0 Then
             'We don't found the seq number
             GetCtrllblText = "    N"

@@ -105,7 +105,7 @@ Public Class GridFilter
     ''' </summary>
     Private Function fsuParseText(ByVal text As String, ByVal column As GridEXColumn) As Object
         If column.Type.Equals(Type.GetType("System.Decimal")) Then
-            If IsNumeric(text) Then
+            If Decimal.TryParse(text, Nothing) Then
                 Return Decimal.Parse(text)
             Else
                 Return Nothing
@@ -123,14 +123,14 @@ Public Class GridFilter
                 Return Nothing
             End If
         ElseIf column.Type.Equals(Type.GetType("System.Int32")) Then
-            If IsNumeric(text) Then
+            If Integer.TryParse(text, Nothing) Then
                 Return Integer.Parse(text)
             Else
                 Return Nothing
             End If
 
         ElseIf column.Type.Equals(Type.GetType("System.Int16")) Then
-            If IsNumeric(text) Then
+            If Int16.TryParse(text, Nothing) Then
 
                 Return Int16.Parse(text)
             Else

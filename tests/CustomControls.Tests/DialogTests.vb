@@ -46,6 +46,20 @@ Public Class DialogTests
         Assert.False(lbSecondOpenForEqual)
         Assert.True(lbSecondOpen)
         Assert.Equal(New String() {"D4"}, GridTests.Codes(grd))
+
+        ' A fraction for a whole-number column is no value, and the condition is added with none.
+        grd.RootTable.FilterCondition = Nothing
+        grd.RootTable.Columns("Qty").Visible = True
+        grd.RootTable.Columns("Qty").Caption = "Qty"
+        Answer(Of CustomControls.GridFilter)(
+            Sub() GridTests.Press(grd, Keys.F9),
+            Sub(f)
+                Pick(Part(Of CustomControls.MultiColumnCombo)(f, "mccColumnList1"), "Caption", "Qty")
+                Pick(Part(Of CustomControls.MultiColumnCombo)(f, "mccOperatorList1"), "CNOP_Desc_1", "Equal")
+                Part(Of CustomControls.Textbox)(f, "txtSchFrom1").Text = "1.5"
+                Click(Part(Of Button)(f, "btnOk"))
+            End Sub)
+        Assert.Empty(GridTests.Codes(grd))
     End Sub
 
     <Fact>

@@ -126,6 +126,51 @@ Public Class GridTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub UserTemplate_SeveralTables_RestoresEachTablesGroups()
+        Login.EmplCode = "E2"
+        App.MsgBoxAnswer = MsgBoxResult.Yes
+        Dim Sales As Func(Of CustDataSet) = Function()
+                                                Dim loSet As CustDataSet = Orders()
+                                                For Each lsChild As String In {"Lines", "Payments"}
+                                                    Dim loChild As DataTable = loSet.Tables.Add(lsChild)
+                                                    loChild.Columns.Add("Code", GetType(String))
+                                                    loChild.Columns.Add("Paid", GetType(Integer))
+                                                    loChild.Rows.Add("A1", 1)
+                                                    loSet.Relations.Add(lsChild, loSet.Tables(0).Columns("Code"), loChild.Columns("Code"))
+                                                Next
+                                                Return loSet
+                                            End Function
+        Dim grd As CustomControls.GridEX = LoadedGrid(Sales())
+        ' Added in this order, the groups of the first table are saved in column order with the
+        ' group numbers 2, 0, 1; the second table has none.
+        grd.Tables(0).Groups.AddRange({New GridEXGroup With {.Column = grd.Tables(0).Columns("Name")},
+                                       New GridEXGroup With {.Column = grd.Tables(0).Columns("Amount")},
+                                       New GridEXGroup With {.Column = grd.Tables(0).Columns("Code")}})
+        grd.Tables(2).Groups.AddRange({New GridEXGroup With {.Column = grd.Tables(2).Columns("Paid")}})
+        Press(grd, Keys.F3)
+
+        Dim loNext As CustomControls.GridEX = LoadedGrid(Sales())
+        Assert.Equal(New String() {"Name", "Amount", "Code"}, (From g In loNext.Tables(0).Groups Select g.Column.Key).ToArray())
+        Assert.Empty(loNext.Tables(1).Groups)
+        Assert.Equal("Paid", loNext.Tables(2).Groups.Single().Column.Key)
+    End Sub
+
+    <Fact>
+    Public Sub Keys_OnAGridWithoutCommand_AskAndThrowNothing()
+        App.MsgBoxAnswer = MsgBoxResult.Yes
+        Dim loSet As CustDataSet = Orders()
+        loSet.SqlCommand = Nothing
+        Dim grd As CustomControls.GridEX = LoadedGrid(loSet)
+        App.LastMsgCode = ""
+        Press(grd, Keys.F3)
+        Press(grd, Keys.F4)
+        Press(grd, Keys.Control Or Keys.F)
+        Press(New CustomControls.GridEX(), Keys.Control Or Keys.F)
+        Assert.Equal("", App.LastMsgCode)
+        Assert.Equal(4, grd.RowCount)
+    End Sub
+
     ''' <summary>
     ''' Stores OrderList's captions as the caption editor does, and reloads them.
     ''' </summary>
