@@ -401,9 +401,6 @@ Public Class MultiColumnCombo
                     Else
                         ' -- allow to update all control regardless display only or not
                         lbAllowUpdate = True
-                        ' When all controls are updated, the row is set back to the position held
-                        ' before Find, so values are read from that row.
-                        .Row = liCurrentRow
                     End If
 
                     If lbAllowUpdate Then
@@ -450,7 +447,7 @@ Public Class MultiColumnCombo
                                 With CType(moRefControl(liCount).Ctrl, NumericEdit)
                                     ' A missing value becomes 0 only when the control cannot hold
                                     ' null. Otherwise the raw value is assigned.
-                                    If Me.DropDownList.GetValue(moRefControl(liCount).BindColumnName) Is Nothing And _
+                                    If Me.DropDownList.GetValue(moRefControl(liCount).BindColumnName) Is System.DBNull.Value And _
                                         .NullBehavior <> Janus.Windows.GridEX.NumericEditNullBehavior.Null Then
                                         .Value = 0
                                     Else
@@ -466,7 +463,7 @@ Public Class MultiColumnCombo
 
                             Case "CheckBox"
                                 With CType(moRefControl(liCount).Ctrl, CheckBox)
-                                    .Checked = CBool(Me.DropDownList.GetValue(moRefControl(liCount).BindColumnName))
+                                    .Checked = Not IsDBNull(Me.DropDownList.GetValue(moRefControl(liCount).BindColumnName)) AndAlso CBool(Me.DropDownList.GetValue(moRefControl(liCount).BindColumnName))
                                     If .DataBindings.Count > 0 Then
                                         Dim loDRV As DataRowView
                                         loDRV = CType(.DataBindings.Item(0).DataSource, DataRowView)
@@ -677,8 +674,7 @@ Public Class MultiColumnCombo
             Call fsuGetLangColumnName()
         End With
 
-        ' Same reset as LoadData. Reload also comes through here, so reference controls added
-        ' before a reload are dropped and must be added again.
+        ' Same reset as LoadData. Reload comes through here too but keeps the reference controls.
         ReDim moRefControl(0)
     End Sub
 
@@ -689,7 +685,9 @@ Public Class MultiColumnCombo
         If Not IsNothing(mDataSource) Then
             If Not IsNothing(mDataSource.SqlCommand) Then
                 loDddlDs = App.GetDataSet(mDataSource.SqlCommand)
+                Dim loRefControl() As RefControl = moRefControl
                 Me.LoadComboData(loDddlDs, Me.ValueMember, Me.DisplayMember)
+                moRefControl = loRefControl
                 Me.ShowSingleLanguage()
             End If
         End If
@@ -812,6 +810,7 @@ Public Class MultiColumnCombo
             Me.Value = loCommonPopup.Row.GridEX.GetValue(Me.ValueMember)
             Me.DropDownList.Row = loCommonPopup.Row.Position
         End If
+        loCommonPopup.Dispose()
     End Sub
 
     ''' <summary>
@@ -924,8 +923,8 @@ Public Class MultiColumnCombo
 
     Private Function ffnGetToolTipValue() As String
         ' Returns Nothing, not an empty string, when there is no data source, no tooltip column,
-        ' or a null in that column of the current row.
-        If Not Me.DataSource Is Nothing And Not msToolTipMember Is Nothing AndAlso Me.DropDownList.GetValue(msToolTipMember) IsNot System.DBNull.Value Then
+        ' or a null in that column of the matched row.
+        If Not Me.DataSource Is Nothing And Not msToolTipMember Is Nothing Then
             Dim liCurRow As Integer
 
             With Me.DropDownList
@@ -934,7 +933,7 @@ Public Class MultiColumnCombo
 
                 ' On a match the drop-down stays on the found row.
                 If .Find(Me.DropDownList.RootTable.Columns(Me.ValueMember), Janus.Windows.GridEX.ConditionOperator.Equal, Me.Value, -1, 1) = True Then
-                    Return CStr(Me.DropDownList.GetValue(msToolTipMember))
+                    If Me.DropDownList.GetValue(msToolTipMember) IsNot System.DBNull.Value Then Return CStr(Me.DropDownList.GetValue(msToolTipMember))
                 Else
                     Return ""
                 End If

@@ -312,7 +312,7 @@ Public Class TCombo
                         End If
                     Case "NumericEdit"
                         Dim loEdit As NumericEdit = CType(loRefCtrl.Ctrl, NumericEdit)
-                        If mSelectedRow(loRefCtrl.BindColumnName) Is Nothing And Not loEdit.NullBehavior = 0 Then
+                        If mSelectedRow(loRefCtrl.BindColumnName) Is DBNull.Value And Not loEdit.NullBehavior = 0 Then
                             loEdit.Value = 0
                         Else
                             loEdit.Value = mSelectedRow(loRefCtrl.BindColumnName)
@@ -323,7 +323,7 @@ Public Class TCombo
                         End If
                     Case "CheckBox"
                         Dim loCheck As CheckBox = CType(loRefCtrl.Ctrl, CheckBox)
-                        loCheck.Checked = CType(mSelectedRow(loRefCtrl.BindColumnName), Boolean)
+                        loCheck.Checked = Not IsDBNull(mSelectedRow(loRefCtrl.BindColumnName)) AndAlso CType(mSelectedRow(loRefCtrl.BindColumnName), Boolean)
                         If loCheck.DataBindings.Count > 0 Then
                             Dim oDataRow As DataRowView = CType(loCheck.DataBindings(0).DataSource, DataRowView)
                             oDataRow(loCheck.DataBindings(0).BindingMemberInfo.BindingField) = loCheck.Checked

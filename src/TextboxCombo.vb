@@ -459,7 +459,7 @@ Public Class TextboxCombo
 
                             Case "NumericEdit"
                                 Dim loTxt As NumericEdit = CType(moRefControl(i).Ctrl, NumericEdit)
-                                If moDRV(moRefControl(i).BindColumnName) Is Nothing And loTxt.NullBehavior <> Janus.Windows.GridEX.NumericEditNullBehavior.KeepInField Then
+                                If moDRV(moRefControl(i).BindColumnName) Is DBNull.Value And loTxt.NullBehavior <> Janus.Windows.GridEX.NumericEditNullBehavior.KeepInField Then
                                     loTxt.Value = 0
                                 Else
                                     loTxt.Value = moDRV(moRefControl(i).BindColumnName)
@@ -471,7 +471,7 @@ Public Class TextboxCombo
 
                             Case "CheckBox"
                                 Dim loTxt As CheckBox = CType(moRefControl(i).Ctrl, CheckBox)
-                                loTxt.Checked = CType(moDRV(moRefControl(i).BindColumnName), Boolean)
+                                loTxt.Checked = Not IsDBNull(moDRV(moRefControl(i).BindColumnName)) AndAlso CType(moDRV(moRefControl(i).BindColumnName), Boolean)
                                 If loTxt.DataBindings.Count > 0 Then  'Bind only if .DataField <> ""
                                     Dim mloDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
                                     mloDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Checked
@@ -560,7 +560,7 @@ Public Class TextboxCombo
 
                         Case "NumericEdit"
                             Dim loTxt As NumericEdit = CType(moRefControl(i).Ctrl, NumericEdit)
-                            If aoSelectedRow.Cells(moRefControl(i).BindColumnName).Value Is Nothing And loTxt.NullBehavior <> Janus.Windows.GridEX.NumericEditNullBehavior.KeepInField Then
+                            If aoSelectedRow.Cells(moRefControl(i).BindColumnName).Value Is DBNull.Value And loTxt.NullBehavior <> Janus.Windows.GridEX.NumericEditNullBehavior.KeepInField Then
                                 loTxt.Value = 0
                             Else
                                 loTxt.Value = aoSelectedRow.Cells(moRefControl(i).BindColumnName).Value
@@ -572,7 +572,7 @@ Public Class TextboxCombo
 
                         Case "CheckBox"
                             Dim loTxt As CheckBox = CType(moRefControl(i).Ctrl, CheckBox)
-                            loTxt.Checked = CType(aoSelectedRow.Cells(moRefControl(i).BindColumnName).Value, Boolean)
+                            loTxt.Checked = Not IsDBNull(aoSelectedRow.Cells(moRefControl(i).BindColumnName).Value) AndAlso CType(aoSelectedRow.Cells(moRefControl(i).BindColumnName).Value, Boolean)
                             If loTxt.DataBindings.Count > 0 Then  'Bind only if .DataField <> ""
                                 Dim mloDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
                                 mloDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Checked

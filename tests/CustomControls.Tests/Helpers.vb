@@ -109,6 +109,28 @@ Public Module Dialogs
         Assert.True(lbAnswered, GetType(T).Name & " was not shown")
     End Sub
 
+    ''' <summary>
+    ''' Runs aoAction and fails if it shows a message box meanwhile, such as ErrorHandler's error
+    ''' box; the box is closed.
+    ''' </summary>
+    Public Sub NoMessageBox(ByVal aoAction As Action)
+        Dim lsShown As String = Nothing
+        Dim loTimer As New Timer With {.Interval = 100}
+        AddHandler loTimer.Tick, Sub()
+                                     Dim loBox As System.Windows.Forms.Form = Application.OpenForms.OfType(Of System.Windows.Forms.Form)().FirstOrDefault(Function(f) f.Modal AndAlso f.Visible)
+                                     If loBox Is Nothing Then Return
+                                     lsShown = loBox.Text
+                                     loBox.Close()
+                                 End Sub
+        loTimer.Start()
+        Try
+            aoAction()
+        Finally
+            loTimer.Dispose()
+        End Try
+        Assert.Null(lsShown)
+    End Sub
+
     Public Sub Click(ByVal aoButton As System.Windows.Forms.Button)
         aoButton.PerformClick()
     End Sub

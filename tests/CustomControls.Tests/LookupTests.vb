@@ -77,6 +77,33 @@ Public Class LookupTests
     End Sub
 
     <Fact>
+    Public Sub MultiColumnCombo_AValueSetByTheProgramTakesItsOwnRowAndItsNulls()
+        Dim loSet As New CustDataSet
+        Dim loTable As DataTable = loSet.Tables.Add("Stock")
+        loTable.Columns.Add("CODE", GetType(String))
+        loTable.Columns.Add("Desc_1", GetType(String))
+        loTable.Columns.Add("Name", GetType(String))
+        loTable.Columns.Add("Active", GetType(Boolean))
+        loTable.Rows.Add("R", "Red", "Rose", True)
+        loTable.Rows.Add("N", DBNull.Value, "None", DBNull.Value)
+        Dim mcc As New CustomControls.MultiColumnCombo
+        mcc.LoadComboData(loSet, "CODE", "CODE")
+        Dim txtName As New CustomControls.Textbox
+        Dim chkActive As New CustomControls.CheckBox With {.Checked = True}
+        mcc.AddRefControl(txtName, "Name")
+        mcc.AddRefControl(chkActive, "Active")
+        mcc.DropDownList.Row = 0
+        NoMessageBox(Sub() mcc.Value = "N")
+        Assert.Equal("", Part(Of ToolTip)(mcc, "ToolTip1").GetToolTip(mcc))
+
+        ' The list stands on another row than the value when the program fills the controls.
+        mcc.DropDownList.Row = 0
+        mcc.UpdateRefControl()
+        Assert.Equal("None", txtName.Text)
+        Assert.False(chkActive.Checked)
+    End Sub
+
+    <Fact>
     Public Sub MultiColumnCombo_ValidatesAgainstTheList()
         Dim mcc As CustomControls.MultiColumnCombo = Colours()
         mcc.Mandatory = True
@@ -105,6 +132,8 @@ Public Class LookupTests
         Dim loHost As New Host
         App.MainReference = loHost
         Dim mcc As CustomControls.MultiColumnCombo = Colours()
+        Dim txtName As New CustomControls.Textbox
+        mcc.AddRefControl(txtName, "Desc_1")
         mcc.ComboType = EnumComboType.ecmDefault
         mcc.DropDownList.RootTable.FilterCondition = New GridEXFilterCondition(mcc.DropDownList.Columns("CODE"), ConditionOperator.Equal, "R")
         Raise(mcc, "OnKeyUp", New KeyEventArgs(Keys.F2))
@@ -117,6 +146,9 @@ Public Class LookupTests
                                                   Click(Part(Of Button)(f, "btnOk"))
                                               End Sub)
         Assert.Equal("B", mcc.Value)
+        ' The reference controls added before F2 still follow the value.
+        mcc.UpdateRefControl()
+        Assert.Equal("Blue", txtName.Text)
 
         App.DataEntryPage = True
         Raise(mcc, "OnMouseEnter", EventArgs.Empty)
@@ -161,11 +193,14 @@ Public Class LookupTests
         Login.LangSeqNum = 2
         Dim tbc As New CustomControls.TextboxCombo With {.SearchType = EnumSearchType.CustProfileSearch}
         Dim txtName As New CustomControls.Textbox
+        Dim numCredit As New CustomControls.NumericEdit With {.NullBehavior = NumericEditNullBehavior.ZeroValue}
         tbc.AddRefControl(txtName, "CustName_", True)
+        tbc.AddRefControl(numCredit, "Credit")
         Dim liSelected As Integer = 0
         AddHandler tbc.SelectedValue, Sub(s, e) liSelected += 1
         Dim txtCode As TextBox = LeaveCode(tbc, "CU01")
         Assert.Equal("頂點", txtName.Text)
+        Assert.Equal("0", numCredit.Text)
         Assert.Equal("", ErrorText(txtCode))
         Assert.Equal("CU01", tbc.GetRow("Code"))
 
@@ -215,7 +250,9 @@ Public Class LookupTests
             Dim loProfiles As New ProfileSearchForm
             Dim tbcProfile As New CustomControls.TextboxCombo With {.SearchType = EnumSearchType.SuppProfileSearch, .SearchForm = loProfiles}
             Dim txtName As New CustomControls.Textbox
+            Dim numCredit As New CustomControls.NumericEdit With {.NullBehavior = NumericEditNullBehavior.ZeroValue}
             tbcProfile.AddRefControl(txtName, "Name")
+            tbcProfile.AddRefControl(numCredit, "Credit")
             Dim liSelected As Integer = 0
             AddHandler tbcProfile.SelectedValue, Sub(s, e) liSelected += 1
             loProfiles.Grid.Load(App.GetDataSet(SP_Tmp03.SuppProfileSearchOne("S01", "C02")))
@@ -228,6 +265,7 @@ Public Class LookupTests
             Assert.Equal("C02", loProfiles.PurchaseOwnerCode)
             Assert.Equal("S01", tbcProfile.Value)
             Assert.Equal("Supplier One", txtName.Text)
+            Assert.Equal("0", numCredit.Text)
             Assert.Equal(1, liSelected)
         Finally
             loForm.Close()
@@ -289,15 +327,18 @@ Public Class LookupTests
         Dim txtName As New CustomControls.Textbox
         Dim calSince As New CustomControls.CalendarCombo
         Dim tbcLink As New CustomControls.TextboxCombo
+        Dim chkVip As New CustomControls.CheckBox
         Dim loName As DataRowView = BoundRow(txtName, "Text", "Name", GetType(String))
         Dim loSince As DataRowView = BoundRow(calSince, "BindableValue", "Since", GetType(Object))
         Dim loLink As DataRowView = BoundRow(tbcLink, "Text", "Link", GetType(String))
         tcb.AddRefControl(txtName, "Name_1")
         tcb.AddRefControl(calSince, "Since")
         tcb.AddRefControl(tbcLink, "Code")
+        tcb.AddRefControl(chkVip, "Vip")
         LeaveCode(tcb, "CU01")
         tcb.UpdateRefControl()
         Assert.Equal("Acme", loName("Name"))
+        Assert.True(chkVip.Checked)
         Assert.Equal(New Date(2020, 5, 6), calSince.BindableValue)
         Assert.Equal("CU01", tbcLink.Value)
 
@@ -307,6 +348,7 @@ Public Class LookupTests
         Assert.True(IsDBNull(calSince.BindableValue))
         Assert.True(IsDBNull(loSince("Since")))
         Assert.Equal("CU02", loLink("Link"))
+        Assert.False(chkVip.Checked)
 
         tcb.ClearRefControl()
         Assert.Equal(New String() {"", "", ""}, {txtName.Text, tbcLink.Value, CStr(loName("Name"))})
