@@ -83,6 +83,7 @@ namespace CustomControls
 
         protected override void OnResize(EventArgs e)
         {
+            base.OnResize(e);
             sizeTree();
         }
 
@@ -297,6 +298,7 @@ namespace CustomControls
 
         protected override void OnResize(EventArgs e)
         {
+            base.OnResize(e);
             sizeTree();
         }
 
@@ -486,6 +488,7 @@ namespace CustomControls
 
         protected override void OnResize(EventArgs e)
         {
+            base.OnResize(e);
             sizeTree();
         }
 
@@ -609,7 +612,7 @@ namespace CustomControls
 
         private void myListView_DrawColumnHeader(object sender, DrawListViewColumnHeaderEventArgs e)
         {
-            DrawColumnHeader(sender, e);
+            if (DrawColumnHeader != null) DrawColumnHeader(sender, e);
         }
 
         private void myListView_MouseUp(object sender, MouseEventArgs e)

@@ -92,6 +92,7 @@ namespace CustomControls
 
         protected override void OnResize(EventArgs e)
         {
+            base.OnResize(e);
             sizeTree();
         }
 

@@ -83,9 +83,10 @@ namespace CustomControls
             InitializeComponent();
         }
 
-        public void SaveUnsavedRecord()
+        public bool SaveUnsavedRecord()
         {
             string err = "";
+            bool saved = true;
             CustomControls.DbService.TableFieldsGetter tableService = new CustomControls.DbService.TableFieldsGetter(WebUrl);           
             try
             {
@@ -93,7 +94,7 @@ namespace CustomControls
                 {
                     if (grid1.Cell(row, 0).Text == "*")
                     {
-                        SaveRow(tableService, row, ref err);
+                        saved = SaveRow(tableService, row, ref err) && saved;
                         if (editingRow == row)
                         {
                             editingRow = -1;
@@ -102,13 +103,18 @@ namespace CustomControls
                 }
                 if (editingRow >= grid1.FixedRows && editingRow < grid1.Rows)
                 {
-                    SaveRow(tableService, editingRow, ref err);
+                    saved = SaveRow(tableService, editingRow, ref err) && saved;
                 }
             }
             finally
             {
                 if (tableService != null) tableService.Dispose();
             }
+            if (!saved)
+            {
+                MessageBox.Show(this, "操作失败[" + err + "]", "失败", MessageBoxButtons.OK, MessageBoxIcon.Warning);
+            }
+            return saved;
         }
 
         public string[,] SaveCellText(GridInputControl gridControl)
@@ -130,9 +136,9 @@ namespace CustomControls
             {
                 bool bright = true;
 
-                for (int j = 0; j < fields.Fields.Count; j++)
+                for (int j = 0; j < tfs.Fields.Count; j++)
                 {
-                    TableField tf = fields.Fields[j];
+                    TableField tf = tfs.Fields[j];
                     if (tf.IsKey)
                     {
                         Cell cell = gridControl.GridHandle.Cell(rowIndex, tf.ColumnIndex);
@@ -147,9 +153,9 @@ namespace CustomControls
                 if (bright)
                 {
                     // update the valies...
-                    for (int j = 0; j < fields.Fields.Count; j++)
+                    for (int j = 0; j < tfs.Fields.Count; j++)
                     {
-                        TableField tf = fields.Fields[j];
+                        TableField tf = tfs.Fields[j];
                         if (tf.IsShow && !tf.IsKey)
                         {
                             Cell cell = gridControl.GridHandle.Cell(rowIndex, tf.ColumnIndex);
@@ -284,10 +290,12 @@ namespace CustomControls
                         cell.Text = DecideCellText(tf.ColumnIndex, DbModifier.CovertValue((int)tf.Type, dr[tf.Name]));
                     }
                     cell.CellType = ConvertType(tf);
-                    if (_decideColorField != string.Empty)
+                    int colour;
+                    if (_decideColorField != string.Empty && dr.Table.Columns.Contains(_decideColorField)
+                        && int.TryParse(dr[this._decideColorField].ToString(), out colour) && colour >= 0 && colour < arrBackCololrs.Length)
                     {
-                        cell.BackColor = this.arrBackCololrs[int.Parse(dr[this._decideColorField].ToString())];
-                        cell.ForeColor = this.arrForeCololrs[int.Parse(dr[this._decideColorField].ToString())];
+                        cell.BackColor = this.arrBackCololrs[colour];
+                        cell.ForeColor = this.arrForeCololrs[colour];
                     }
                     cell.Locked = !tf.AllowUpdate;
                 }
@@ -721,14 +729,7 @@ namespace CustomControls
                     {
                         if (CompareRecord(findFields, v, i))
                         {
-                            if (this.grid1.InvokeRequired == true)
-                            {
-                                this.grid1.Invoke(new TableChangedHandler(this.grid1.Row(i).Delete));
-                            }
-                            else
-                            {
-                                this.grid1.Row(i).Delete();
-                            }
+                            //the row's keys are read for the database before the row goes
                             if (delDatabase)
                             {
                                 if (!DelRowFromDataBase(i, ref err))
@@ -740,6 +741,14 @@ namespace CustomControls
                             else
                             {
                                 bModifed = true;
+                            }
+                            if (this.grid1.InvokeRequired == true)
+                            {
+                                this.grid1.Invoke(new TableChangedHandler(this.grid1.Row(i).Delete));
+                            }
+                            else
+                            {
+                                this.grid1.Row(i).Delete();
                             }
                         }
                     }
@@ -816,6 +825,7 @@ namespace CustomControls
             {
                 grid1.InsertRow(row, 1);
             }
+            grid1.Cell(row, 0).Text = "*";
 
             allowSendSetCellTextEvent = false;
             for (int i = 0; i < fields.Fields.Count; i++)
@@ -1207,8 +1217,11 @@ namespace CustomControls
                                     {
                                         FillUseNamedTable(dlgSubTable.Grid, locator, dlgSubTable.Grid.Fields, ds);
                                     }
+                                    tableService.Dispose();
                                 }
                             }
+                            dlgSubTable.ShowDialog(this);
+                            dlgSubTable.Dispose();
                         }
                         break;
                 }
@@ -1374,16 +1387,18 @@ namespace CustomControls
                     }
                     return max;
                 case CalculateMethod.Ave:
+                    int aveCount = 0;
                     for (int i = row; i <= rowEnd; i++)
                     {
                         double v = GetNumericValue(i -grid1.FixedRows, col);
                         if (!double.IsNaN(v))
                         {
                             sum += v;
+                            aveCount++;
                         }
                     }
-                    if (rowEnd - row >= 0)
-                        return sum / (rowEnd - row + 1);
+                    if (aveCount > 0)
+                        return sum / aveCount;
                     return sum;
                 case CalculateMethod.Number:
                     {
@@ -1591,7 +1606,7 @@ namespace CustomControls
                 if (grid1.FixedRows > 0)
                 {
                     string strHead = string.Empty;
-                    for (int i = 1; i < grid1.Cols; i++)
+                    for (int i = grid1.Selection.FirstCol; i <= grid1.Selection.LastCol; i++)
                     {
                         strHead += grid1.Cell(0, i).Text + "\t";
                     }

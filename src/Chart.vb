@@ -46,9 +46,12 @@ Public Class Chart
     Private Sub TChart_GetAxisLabel(ByVal sender As Object, ByVal e As Steema.TeeChart.GetAxisLabelEventArgs) Handles TChart.GetAxisLabel
 
         ' Bottom-axis labels are the x values, which are row indices; each is swapped for that
-        ' row's XLabel, and values outside the row range keep their number.
+        ' row's XLabel, a tick between two rows gets none, and values outside the row range keep
+        ' their number.
         If (sender Is Me.TChart.Axes.Bottom) Then
-            If (CInt(e.LabelText) >= 0 And CInt(e.LabelText) <= moDataSet.Tables(0).Rows.Count - 1) Then
+            If CDbl(e.LabelText) <> Fix(CDbl(e.LabelText)) Then
+                e.LabelText = ""
+            ElseIf (CInt(e.LabelText) >= 0 And CInt(e.LabelText) <= moDataSet.Tables(0).Rows.Count - 1) Then
                 'For change the format of label.
                 e.LabelText = moDataSet.Tables(0).Rows(CInt(e.LabelText))("XLabel")
             End If
@@ -213,6 +216,9 @@ Public Class Chart
         Try
             'Remove the Chart.
             Me.TChart.Series.Clear()
+            ' The marks tips and the legend handler LoadChart added go with their series.
+            Me.TChart.Tools.Clear()
+            RemoveHandler Me.TChart.GetLegendText, AddressOf TChart_GetLegendText
             Me.TChart.Header.Text = ""
         Catch ex As Exception
             ErrorHandler.ShowErrorBox(ex, False)

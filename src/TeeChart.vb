@@ -111,6 +111,8 @@ Public Class TeeChart
     Public Sub Reset()
         Try
             Me.TChart.Series.Clear()
+            ' The marks tips LoadChart added go with their series.
+            Me.TChart.Tools.Clear()
             Me.TChart.Header.Text = ""
         Catch ex As Exception
             ErrorHandler.ShowErrorBox(ex, False)
@@ -122,9 +124,11 @@ Public Class TeeChart
     End Sub
 
     Private Sub TChart_GetAxisLabel(ByVal sender As Object, ByVal e As Steema.TeeChart.GetAxisLabelEventArgs) Handles TChart.GetAxisLabel
-        ' Only bottom-axis labels inside the row range are replaced. A DBNull label becomes empty
-        ' text.
-        If CType(sender, Axis) Is Me.TChart.Axes.Bottom AndAlso _
+        ' Only bottom-axis labels inside the row range are replaced, and a tick between two rows
+        ' gets none. A DBNull label becomes empty text.
+        If CType(sender, Axis) Is Me.TChart.Axes.Bottom AndAlso CDbl(e.LabelText) <> Math.Floor(CDbl(e.LabelText)) Then
+            e.LabelText = ""
+        ElseIf CType(sender, Axis) Is Me.TChart.Axes.Bottom AndAlso _
                 (CInt(e.LabelText) >= 0 And CInt(e.LabelText) <= moDataSet.Tables(0).Rows.Count - 1) Then
             e.LabelText = CStr(IIf(moDataSet.Tables(0).Rows(CInt(e.LabelText)).Item(msLabelColumnName) Is System.DBNull.Value, _
                 "", _
