@@ -21,18 +21,18 @@ Public Class CalendarCombo
             fsuSetdropdownlook()
 
             Me.ShowNullButton = True
-            Me.DateFormat = CType(4, Janus.Windows.CalendarCombo.DateFormat)
+            Me.DateFormat = Janus.Windows.CalendarCombo.DateFormat.Custom
             Me.CustomFormat = "yyyy/MM/dd"
 
             ' Values other than 1, 2 or 3 keep the control's default button texts.
             Select Case Login.LangSeqNum
-                Case 1
+                Case EnumLangSeq.English
                     Me.TodayButtonText = "Today"
                     Me.NullButtonText = "Null"
-                Case 2
+                Case EnumLangSeq.BigFive
                     Me.TodayButtonText = "今天"
                     Me.NullButtonText = "空白"
-                Case 3
+                Case EnumLangSeq.SimpleFive
                     Me.TodayButtonText = "今天"
                     Me.NullButtonText = "空白"
             End Select

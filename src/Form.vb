@@ -76,7 +76,7 @@ Public Class Form
             ' Matching is on the runtime type's short name. A control whose name matches but which
             ' is not the cast type throws InvalidCastException, which is swallowed so the walk
             ' goes on.
-            Select Case CType(aoControl, Object).GetType().Name
+            Select Case aoControl.GetType().Name
                 Case "Button"
                     Dim loCtrl As Button
                     loCtrl = CType(aoControl, Button)
@@ -141,7 +141,7 @@ Public Class Form
 
 		'Add caption
 		Try
-            lsName = CType(aoControl, Object).GetType().Name
+            lsName = aoControl.GetType().Name
             Select Case lsName
                 Case "Button"
                     Dim loCtrl As Button
@@ -214,7 +214,7 @@ Public Class Form
 		Try
             ' RadioButton and CheckBox are not counted here, although the tab-order overload
             ' checks them.
-            lsName = CType(aoControl, Object).GetType().Name
+            lsName = aoControl.GetType().Name
             Select Case lsName
                 Case "MultiColumnCombo"
                     Dim loCtrl As MultiColumnCombo
@@ -274,7 +274,7 @@ Public Class Form
 		Call Library.App.SetErrorMsgPanel("")
 		' Starts at the first control in the form's tab order. GetNextControl returns Nothing
 		' after the last one, which ends the loop.
-		loControl = Me.GetNextControl(CType(Me, Control), True)
+		loControl = Me.GetNextControl(Me, True)
 
 		Do While Not loControl Is Nothing And miErrorCount = 0
             ' Compares the full type name, namespace included. A control from another namespace

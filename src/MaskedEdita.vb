@@ -149,7 +149,7 @@ Public Class MaskedEdita
             Call fsuShowError("")
             ' Rebuilds the joined code, which fires txtCode_TextChanged and so raises TextChanged.
             ' Fields "AB", "CDE" and blank give "AB-CDE-", and all blank gives "--".
-            txtCode.Text = CType(ffnGetText(), String)
+            txtCode.Text = ffnGetText()
 
         Catch ex As Exception
             Call ErrorHandler.ShowErrorBox(ex, False)
@@ -255,7 +255,7 @@ Public Class MaskedEdita
             jmeCode3.Text = lsaArr(2)
         End If
     End Sub
-    Private Function ffnGetText() As Object
+    Private Function ffnGetText() As String
         Return Trim(jmeCode1.Text) & "-" & Trim(jmeCode2.Text) & _
         "-" & Trim(jmeCode3.Text)
     End Function

@@ -160,10 +160,8 @@ Public Class RadioButton
                 '------------------------------------------------------------------------------------
                 ' Show Language Tool when right key pressing on the controls
                 '------------------------------------------------------------------------------------
-                Dim asPinLabel As String
-                asPinLabel = Library.App.MainReference.LoadPopUpdateCtrlLbl(Me.FindForm.Name, Me.FindForm.Tag, Me.Name, Me.Text)
                 ' The caption returned by the language tool replaces the text at once.
-                Me.Text = asPinLabel
+                Me.Text = Library.App.MainReference.LoadPopUpdateCtrlLbl(Me.FindForm.Name, Me.FindForm.Tag, Me.Name, Me.Text)
             End If
         End If
 

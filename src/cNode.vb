@@ -196,12 +196,10 @@ Namespace CustomControls
         Private Sub fsuSetAccessRight(ByVal aNodes As cNode)
             Dim lCounter As Integer
             Dim lNode As oNode
-            Dim lNodeNature As String
             For lCounter = 0 To aNodes.List.Count - 1
                 lNode = CType(aNodes.List.Item(lCounter), oNode)
                 If lNode.IsNode Then
-                    lNodeNature = lNode.NodeNature
-                    Select Case lNodeNature
+                    Select Case lNode.NodeNature
                         Case "1"
                             lNode.IsGranted = True
                         Case "2"
@@ -216,7 +214,7 @@ Namespace CustomControls
                             lNode.IsGranted = False
                     End Select
                 End If
-                fsuSetAccessRight(CType(aNodes.List.Item(lCounter), oNode).SubNodes)
+                fsuSetAccessRight(lNode.SubNodes)
             Next
         End Sub
     End Class
