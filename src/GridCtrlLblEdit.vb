@@ -20,28 +20,28 @@ Public Class GridCtrlLblEdit
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
         Dim GrdRow As Janus.Windows.GridEX.GridEXRow
         Dim EdtName As String
-        Dim EdtBiG5Name As String
-        Dim EdtSImName As String
+        Dim EdtBig5Name As String
+        Dim EdtSimName As String
         Dim NotImport As Boolean
         Dim FilePath As String
         Dim OnLoadStr As String
         Try
             EdtName = ""
-            EdtBiG5Name = ""
-            EdtSImName = ""
+            EdtBig5Name = ""
+            EdtSimName = ""
             NotImport = False
             ' A read-only grid still saves, but through the Bbrmain procedures, with no "~" or
             ' visibility flag, no script file and no cache refresh.
             If GridList.AllowEdit = Janus.Windows.GridEX.InheritableBoolean.False Then
                 For Each GrdRow In GridList.GetRows
                     EdtName = EdtName + GrdRow.DataRow.Item("Seq") + GrdRow.DataRow.Item("EngName") + "|"
-                    EdtBiG5Name = EdtBiG5Name + GrdRow.DataRow.Item("Seq") + GrdRow.DataRow.Item("BiG5Name") + "|"
-                    EdtSImName = EdtSImName + GrdRow.DataRow.Item("Seq") + GrdRow.DataRow.Item("SImName") + "|"
+                    EdtBig5Name = EdtBig5Name + GrdRow.DataRow.Item("Seq") + GrdRow.DataRow.Item("Big5Name") + "|"
+                    EdtSimName = EdtSimName + GrdRow.DataRow.Item("Seq") + GrdRow.DataRow.Item("SimName") + "|"
                 Next
                 Dim _sql As SqlClient.SqlCommand
                 _sql = SP04.Getsqlcommand("DelBbrmainCtrlb", FormName, "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "")
                 App.RunSQL(_sql, Nothing, True)
-                _sql = SP04.Getsqlcommand("SaveBbrmainCtrlb", FormName, "Bbrmain", EdtName, EdtBiG5Name, EdtSImName, "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "")
+                _sql = SP04.Getsqlcommand("SaveBbrmainCtrlb", FormName, "Bbrmain", EdtName, EdtBig5Name, EdtSimName, "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "")
                 App.RunSQL(_sql, Nothing, True)
             Else
                 For Each GrdRow In GridList.GetRows
@@ -53,13 +53,13 @@ Public Class GridCtrlLblEdit
                          , GrdRow.DataRow.Item("BbrmainKey") + "~" _
                          , GrdRow.DataRow.Item("EngName") + "~") _
                              + IIf(GrdRow.DataRow.Item("Visible") = 0, "N|", "Y|")
-                    EdtBiG5Name = EdtBiG5Name + GrdRow.DataRow.Item("Seq") + IIf(Trim(GrdRow.DataRow.Item("BiG5Name")) = "" _
+                    EdtBig5Name = EdtBig5Name + GrdRow.DataRow.Item("Seq") + IIf(Trim(GrdRow.DataRow.Item("Big5Name")) = "" _
                          , GrdRow.DataRow.Item("BbrmainKey") + "~" _
-                         , GrdRow.DataRow.Item("BiG5Name") + "~") _
+                         , GrdRow.DataRow.Item("Big5Name") + "~") _
                              + IIf(GrdRow.DataRow.Item("Visible") = 0, "N|", "Y|")
-                    EdtSImName = EdtSImName + GrdRow.DataRow.Item("Seq") + IIf(Trim(GrdRow.DataRow.Item("SImName")) = "" _
+                    EdtSimName = EdtSimName + GrdRow.DataRow.Item("Seq") + IIf(Trim(GrdRow.DataRow.Item("SimName")) = "" _
                          , GrdRow.DataRow.Item("BbrmainKey") + "~" _
-                         , GrdRow.DataRow.Item("SImName") + "~") _
+                         , GrdRow.DataRow.Item("SimName") + "~") _
                              + IIf(GrdRow.DataRow.Item("Visible") = 0, "N|", "Y|")
                 Next
 
@@ -76,14 +76,14 @@ Public Class GridCtrlLblEdit
                 OnLoadStr = String.Format("insert into [CtrlLbl]([CTLB_FormName],[CTLB_InstanceName],[CTLB_CtrlName]," _
                                              + "[CTLB_Text_1],[CTLB_Text_2],[CTLB_Text_3])" _
                                              + " select '{0}','{1}','{2}','{3}',N'{4}',N'{5}';" _
-                                                , "SP", "", Replace(FormName, "'", "''"), Replace(EdtName, "'", "''"), Replace(EdtBiG5Name, "'", "''"), Replace(EdtSImName, "'", "''"))
+                                                , "SP", "", Replace(FormName, "'", "''"), Replace(EdtName, "'", "''"), Replace(EdtBig5Name, "'", "''"), Replace(EdtSimName, "'", "''"))
                 LogEx.AppendInfoFile(FilePath, OnLoadStr)
 
                 Dim _sql As SqlClient.SqlCommand
                 ' The old rows are deleted before the new ones are saved.
                 _sql = SP04.Getsqlcommand("GridCtrlLblDel", FormName, "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "")
                 App.RunSQL(_sql, Nothing, True)
-                _sql = SP04.Getsqlcommand("GridCtrlLblSave", FormName, EdtName, EdtBiG5Name, EdtSImName, "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "")
+                _sql = SP04.Getsqlcommand("GridCtrlLblSave", FormName, EdtName, EdtBig5Name, EdtSimName, "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "")
                 App.RunSQL(_sql, Nothing, True)
                 ' The cache is rewritten and reloaded so open screens pick up the new captions.
                 XMLLoader.Write("CtrlLbl")

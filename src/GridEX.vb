@@ -887,9 +887,9 @@ Public Class GridEX
         Dim lcolumnGrpSeq As Integer
         Dim lcolumnVisible As String
         Dim lcolumnWidth As Integer
-        Dim lSvisible As String = ""
-        Dim lSGrpSeq As String = ""
-        Dim llSSort As String = ""
+        Dim lsVisible As String = ""
+        Dim lsGrpSeq As String = ""
+        Dim lsSort As String = ""
         Dim loReturnDs As Object
         Dim lsqlCommand As System.Data.SqlClient.SqlCommand
 
@@ -909,7 +909,7 @@ Public Class GridEX
                             lcolumnSeq = CStr(.Index)
                             lcolumnPosition = .Position
                             lcolumnWidth = .Width
-                            lSvisible = lSvisible & lcolumnVisible & "~" & lcolumnSeq & "~" & lcolumnPosition & "~" & CStr(lcolumnWidth) & "|"
+                            lsVisible = lsVisible & lcolumnVisible & "~" & lcolumnSeq & "~" & lcolumnPosition & "~" & CStr(lcolumnWidth) & "|"
                         End With
 
                         With loColumn
@@ -920,13 +920,13 @@ Public Class GridEX
                                 lcolumnGrpPosition = .Index
                                 lcolumnGrpSeq = .Group.Index
                                 lcolumnGrpSortOrder = .Group.SortOrder.GetHashCode
-                                lSGrpSeq = lSGrpSeq & lcolumnGrpPosition & "~" & lcolumnGrpSeq & "~" & lcolumnGrpSortOrder & "|"
+                                lsGrpSeq = lsGrpSeq & lcolumnGrpPosition & "~" & lcolumnGrpSeq & "~" & lcolumnGrpSortOrder & "|"
                             End If
                         End With
                     Next
                     'Save Column sortkey
                     For Each loSortKey In Me.RootTable.SortKeys
-                        llSSort = llSSort & CStr(loSortKey.Column.Index) & "~" & CStr(loSortKey.SortOrder.GetHashCode) & "|"
+                        lsSort = lsSort & CStr(loSortKey.Column.Index) & "~" & CStr(loSortKey.SortOrder.GetHashCode) & "|"
                     Next
 
                 ElseIf Me.Tables.Count > 1 Then
@@ -937,7 +937,7 @@ Public Class GridEX
                                 lcolumnSeq = CStr(.Index)
                                 lcolumnPosition = .Position
                                 lcolumnWidth = .Width
-                                lSvisible = lSvisible & CStr(lilooptable) & "~" & lcolumnVisible & "~" & lcolumnSeq & "~" & lcolumnPosition & "~" & CStr(lcolumnWidth) & "|"
+                                lsVisible = lsVisible & CStr(lilooptable) & "~" & lcolumnVisible & "~" & lcolumnSeq & "~" & lcolumnPosition & "~" & CStr(lcolumnWidth) & "|"
                             End With
 
                             With loColumn
@@ -946,12 +946,12 @@ Public Class GridEX
                                     lcolumnGrpPosition = .Index
                                     lcolumnGrpSeq = .Group.Index
                                     lcolumnGrpSortOrder = .Group.SortOrder.GetHashCode
-                                    lSGrpSeq = lSGrpSeq & CStr(lilooptable) & "~" & lcolumnGrpPosition & "~" & lcolumnGrpSeq & "~" & lcolumnGrpSortOrder & "|"
+                                    lsGrpSeq = lsGrpSeq & CStr(lilooptable) & "~" & lcolumnGrpPosition & "~" & lcolumnGrpSeq & "~" & lcolumnGrpSortOrder & "|"
                                 End If
                             End With
                         Next
                         For Each loSortKey In Me.Tables(lilooptable).SortKeys
-                            llSSort = llSSort & CStr(lilooptable) & "~" & CStr(loSortKey.Column.Index) & "~" & CStr(loSortKey.SortOrder.GetHashCode) & "|"
+                            lsSort = lsSort & CStr(lilooptable) & "~" & CStr(loSortKey.Column.Index) & "~" & CStr(loSortKey.SortOrder.GetHashCode) & "|"
                         Next
                     Next
                 End If
@@ -959,7 +959,7 @@ Public Class GridEX
             End If
 
 
-            lsqlCommand = Library.SP.GridLdlSeqSave(moDataSet.SqlCommand.CommandText.ToString, Library.Login.EmplCode, lSvisible.ToString.Trim, lSGrpSeq.ToString.Trim, llSSort.ToString.Trim, mTimestamp)
+            lsqlCommand = Library.SP.GridLdlSeqSave(moDataSet.SqlCommand.CommandText.ToString, Library.Login.EmplCode, lsVisible.ToString.Trim, lsGrpSeq.ToString.Trim, lsSort.ToString.Trim, mTimestamp)
 
             loReturnDs = Nothing
             If (Library.App.RunSQL(lsqlCommand, loReturnDs, True)) Then
@@ -980,39 +980,37 @@ Public Class GridEX
 
         On Error Resume Next
 
-        Dim lsGrpSeq As String
+        Dim lsVisibleSeq As String
         Dim lasGrpSeq() As String
         Dim lasSeq() As String
-        Dim lsSeq As String
+        Dim lsGrpSeq As String
         Dim lasSeq2() As String
-        Dim lasGrpSeq2() As String
+        Dim lasVisibleSeq() As String
         Dim lasSSort2() As String
-        Dim laloGrp As GridEXGroup
-        Dim laloSSort As GridEXSortKey
+        Dim loGrp As GridEXGroup
+        Dim loSortKey As GridEXSortKey
         Dim laloGrps(), laloGrpx() As GridEXGroup
         Dim liLoop As Integer
-        Dim lasOTimeStamp() As Byte
+        Dim laStoredTimeStamp() As Byte
 
         If Not moDataSet.SqlCommand Is Nothing Then
 
-            ' lsGrpSeq is parsed as the visibility/position/width records, lsSeq as the group
-            ' records and lasSeq3 as the sort-key records. With no visibility records the columns
-            ' are auto-sized instead.
-            lsGrpSeq = CtrlGridSeq.GetString(moDataSet.SqlCommand.CommandText.ToString, Login.EmplCode, GridTemplateType.DefaultVisibleColumn)
-            lsSeq = CtrlGridSeq.GetString(moDataSet.SqlCommand.CommandText.ToString, Login.EmplCode, GridTemplateType.GroupByColumn)
-            Dim lasSeq3 As String = CtrlGridSeq.GetString(moDataSet.SqlCommand.CommandText.ToString, Login.EmplCode, GridTemplateType.SortKeyColumn)
+            ' With no visibility records the columns are auto-sized instead.
+            lsVisibleSeq = CtrlGridSeq.GetString(moDataSet.SqlCommand.CommandText.ToString, Login.EmplCode, GridTemplateType.DefaultVisibleColumn)
+            lsGrpSeq = CtrlGridSeq.GetString(moDataSet.SqlCommand.CommandText.ToString, Login.EmplCode, GridTemplateType.GroupByColumn)
+            Dim lsSortSeq As String = CtrlGridSeq.GetString(moDataSet.SqlCommand.CommandText.ToString, Login.EmplCode, GridTemplateType.SortKeyColumn)
 
             'If not template then autosize column
-            If lsGrpSeq = "" Then
+            If lsVisibleSeq = "" Then
                 'Resize the column of this table
                 fsuSetColumnAutoResize()
             End If
             'Begin check timestamp
-            lasOTimeStamp = CtrlGridSeq.GetTimeStamp(moDataSet.SqlCommand.CommandText.ToString, Login.EmplCode)
+            laStoredTimeStamp = CtrlGridSeq.GetTimeStamp(moDataSet.SqlCommand.CommandText.ToString, Login.EmplCode)
             ' The stored template's timestamp must equal the one read with the captions in
             ' fsuSetCtrlLbl. On a mismatch the template is deleted and the user is told, and
             ' nothing further is applied here. A stored timestamp of Nothing counts as a match.
-            If Not CompareArrayValue(lasOTimeStamp, mTimestamp) Then
+            If Not CompareArrayValue(laStoredTimeStamp, mTimestamp) Then
                 Call DelGridLdlSeq()
                 Library.App.ShowMsgBox("GRIDROLLBK", "", "")
                 Exit Function
@@ -1020,24 +1018,24 @@ Public Class GridEX
 
             If Me.Tables.Count = 1 Then
                 'Set the control label to the column
-                lasSeq2 = Split(lsGrpSeq, "|")
+                lasSeq2 = Split(lsVisibleSeq, "|")
 
                 For liLoop = 0 To lasSeq2.GetUpperBound(0)
 
-                    lasGrpSeq2 = Split(lasSeq2(liLoop), "~")
+                    lasVisibleSeq = Split(lasSeq2(liLoop), "~")
                     ' Single-table visibility record "Y~colIndex~position~width". For example,
                     ' "Y~3~0~120" shows column 3 first at width 120. Records with another field
                     ' count are skipped, including the empty piece after the trailing "|".
-                    If lasGrpSeq2.GetUpperBound(0) = 3 Then
-                        Me.RootTable.Columns(CInt(lasGrpSeq2(1))).Visible = IIf(lasGrpSeq2(0) = "Y", True, False)
-                        Me.RootTable.Columns(CInt(lasGrpSeq2(1))).Position = CInt(lasGrpSeq2(2))
-                        Me.RootTable.Columns(CInt(lasGrpSeq2(1))).Width = CInt(lasGrpSeq2(3))
+                    If lasVisibleSeq.GetUpperBound(0) = 3 Then
+                        Me.RootTable.Columns(CInt(lasVisibleSeq(1))).Visible = IIf(lasVisibleSeq(0) = "Y", True, False)
+                        Me.RootTable.Columns(CInt(lasVisibleSeq(1))).Position = CInt(lasVisibleSeq(2))
+                        Me.RootTable.Columns(CInt(lasVisibleSeq(1))).Width = CInt(lasVisibleSeq(3))
                     End If
                 Next
                 'Set the grouping if there is a template
-                If lsSeq <> "" Then
+                If lsGrpSeq <> "" Then
                     Me.GroupByBoxVisible = True
-                    lasSeq = Split(lsSeq, "|")
+                    lasSeq = Split(lsGrpSeq, "|")
                     ' Stops one short of the upper bound because saved strings end with "|", so
                     ' the last split piece is empty.
                     For liLoop = 0 To lasSeq.GetUpperBound(0) - 1
@@ -1052,12 +1050,12 @@ Public Class GridEX
                             ReDim Preserve laloGrpx(lasSeq.GetUpperBound(0) - 1)
 
                             'Set the grouping
-                            laloGrp = New GridEXGroup
-                            laloGrp.Column = Me.RootTable.Columns(CInt(lasGrpSeq(0)))
-                            laloGrp.SortOrder = CInt(lasGrpSeq(2))
+                            loGrp = New GridEXGroup
+                            loGrp.Column = Me.RootTable.Columns(CInt(lasGrpSeq(0)))
+                            loGrp.SortOrder = CInt(lasGrpSeq(2))
 
                             'Set the grouping
-                            laloGrpx(lasGrpSeq(1)) = laloGrp
+                            laloGrpx(lasGrpSeq(1)) = loGrp
                         End If
                     Next
                     'Add grouping
@@ -1071,8 +1069,8 @@ Public Class GridEX
                 End If
 
                 'Set the sort key to the column
-                If lasSeq3 <> "" Then
-                    lasSeq2 = Split(lasSeq3, "|")
+                If lsSortSeq <> "" Then
+                    lasSeq2 = Split(lsSortSeq, "|")
 
                     For liLoop = 0 To lasSeq2.GetUpperBound(0) - 1
 
@@ -1081,26 +1079,26 @@ Public Class GridEX
                         ' Sort record "colIndex~sortOrder". The order is the enum's integer value
                         ' as saved.
                         If lasSSort2.GetUpperBound(0) = 1 Then
-                            laloSSort = New GridEXSortKey(Me.RootTable.Columns(CInt(lasSSort2(0))))
-                            laloSSort.SortOrder = CInt(lasSSort2(1))
-                            Me.RootTable.SortKeys.Add(laloSSort)
+                            loSortKey = New GridEXSortKey(Me.RootTable.Columns(CInt(lasSSort2(0))))
+                            loSortKey.SortOrder = CInt(lasSSort2(1))
+                            Me.RootTable.SortKeys.Add(loSortKey)
                         End If
                     Next
                 End If
                 'Multiples table
             ElseIf Me.Tables.Count > 1 Then
-                lasSeq2 = Split(lsGrpSeq, "|")
+                lasSeq2 = Split(lsVisibleSeq, "|")
 
-                If lsGrpSeq <> "" Then
+                If lsVisibleSeq <> "" Then
 
                     For liLoop = 0 To lasSeq2.GetUpperBound(0)
-                        lasGrpSeq2 = Split(lasSeq2(liLoop), "~")
+                        lasVisibleSeq = Split(lasSeq2(liLoop), "~")
                         ' The multi-table visibility record puts the table number first:
                         ' "table~Y~colIndex~position~width".
-                        If lasGrpSeq2.GetUpperBound(0) = 4 Then
-                            Me.Tables(CInt(lasGrpSeq2(0))).Columns(CInt(lasGrpSeq2(2))).Visible = IIf(lasGrpSeq2(1) = "Y", True, False)
-                            Me.Tables(CInt(lasGrpSeq2(0))).Columns(CInt(lasGrpSeq2(2))).Position = CInt(lasGrpSeq2(3))
-                            Me.Tables(CInt(lasGrpSeq2(0))).Columns(CInt(lasGrpSeq2(2))).Width = CInt(lasGrpSeq2(4))
+                        If lasVisibleSeq.GetUpperBound(0) = 4 Then
+                            Me.Tables(CInt(lasVisibleSeq(0))).Columns(CInt(lasVisibleSeq(2))).Visible = IIf(lasVisibleSeq(1) = "Y", True, False)
+                            Me.Tables(CInt(lasVisibleSeq(0))).Columns(CInt(lasVisibleSeq(2))).Position = CInt(lasVisibleSeq(3))
+                            Me.Tables(CInt(lasVisibleSeq(0))).Columns(CInt(lasVisibleSeq(2))).Width = CInt(lasVisibleSeq(4))
                         End If
                     Next
                 End If
@@ -1108,10 +1106,10 @@ Public Class GridEX
                 Dim liTableNextSeq As Integer = 0 ' liTableNextSeq "Use to control the command series for set group"
                 Dim liGrpSeq As Integer = 0    'liGrpSeq "Use to control the command series for set group"
                 'Set the grouping if there is a template
-                If Not lsSeq = "" Then
+                If Not lsGrpSeq = "" Then
                     'Set the control label to the column
                     Me.GroupByBoxVisible = True
-                    lasSeq = Split(lsSeq, "|")
+                    lasSeq = Split(lsGrpSeq, "|")
 
 
                     For liLoop = 0 To lasSeq.GetUpperBound(0) - 1
@@ -1130,10 +1128,10 @@ Public Class GridEX
                                 ' within a table.
                                 ReDim Preserve laloGrps(Math.Max(CInt(lasGrpSeq(2)), If(laloGrps Is Nothing, 0, laloGrps.GetUpperBound(0))))
 
-                                laloGrp = New GridEXGroup
-                                laloGrp.Column = Me.Tables(CInt(lasGrpSeq(0))).Columns(CInt(lasGrpSeq(1)))
-                                laloGrp.SortOrder = CInt(lasGrpSeq(3))
-                                laloGrps(lasGrpSeq(2)) = laloGrp
+                                loGrp = New GridEXGroup
+                                loGrp.Column = Me.Tables(CInt(lasGrpSeq(0))).Columns(CInt(lasGrpSeq(1)))
+                                loGrp.SortOrder = CInt(lasGrpSeq(3))
+                                laloGrps(lasGrpSeq(2)) = loGrp
                                 liGrpSeq = liGrpSeq + 1
                             Else
                                 Me.Tables(liTableNextSeq).Groups.AddRange(laloGrps)
@@ -1144,10 +1142,10 @@ Public Class GridEX
 
                                 ReDim Preserve laloGrps(CInt(IIf(CInt(lasGrpSeq(2)) > liGrpSeq, CInt(lasGrpSeq(2)), liGrpSeq)))
 
-                                laloGrp = New GridEXGroup
-                                laloGrp.Column = Me.Tables(CInt(lasGrpSeq(0))).Columns(CInt(lasGrpSeq(1)))
-                                laloGrp.SortOrder = CInt(lasGrpSeq(3))
-                                laloGrps(lasGrpSeq(2)) = laloGrp
+                                loGrp = New GridEXGroup
+                                loGrp.Column = Me.Tables(CInt(lasGrpSeq(0))).Columns(CInt(lasGrpSeq(1)))
+                                loGrp.SortOrder = CInt(lasGrpSeq(3))
+                                laloGrps(lasGrpSeq(2)) = loGrp
                                 liGrpSeq = liGrpSeq + 1
                             End If
 
@@ -1164,8 +1162,8 @@ Public Class GridEX
                     Me.SaveLayoutData()
                 End If
                 'Set the sort key to the column
-                If Not lasSeq3 = "" Then
-                    lasSeq2 = Split(lasSeq3, "|")
+                If Not lsSortSeq = "" Then
+                    lasSeq2 = Split(lsSortSeq, "|")
 
                     For liLoop = 0 To lasSeq2.GetUpperBound(0) - 1
 
@@ -1173,10 +1171,10 @@ Public Class GridEX
 
                         ' Multi-table sort record "table~colIndex~sortOrder".
                         If lasSSort2.GetUpperBound(0) = 2 Then
-                            laloSSort = New GridEXSortKey(Me.Tables(CInt(lasSSort2(0))).Columns(CInt(lasSSort2(1))))
-                            laloSSort.SortOrder = CInt(lasSSort2(2))
+                            loSortKey = New GridEXSortKey(Me.Tables(CInt(lasSSort2(0))).Columns(CInt(lasSSort2(1))))
+                            loSortKey.SortOrder = CInt(lasSSort2(2))
 
-                            Me.Tables(CInt(lasSSort2(0))).SortKeys.Add(laloSSort)
+                            Me.Tables(CInt(lasSSort2(0))).SortKeys.Add(loSortKey)
                         End If
                     Next
                 End If

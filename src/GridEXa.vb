@@ -51,11 +51,11 @@ Public Class GridEXa
 			' Language 1 is English; 2 and 3 share the Chinese text; any other value keeps the
 			' default text.
 			Select Case Library.Login.LangSeqNum
-				Case 1
+				Case Library.EnumLangSeq.English
 					Me.GroupByBoxInfoText = "Drag a column header here to group by that column"
-				Case 2
+				Case Library.EnumLangSeq.BigFive
 					Me.GroupByBoxInfoText = "拉拖欄位名稱至此處組合"
-				Case 3
+				Case Library.EnumLangSeq.SimpleFive
 					Me.GroupByBoxInfoText = "拉拖欄位名稱至此處組合"
 			End Select
 		End If
@@ -214,11 +214,11 @@ Public Class GridEXa
 						Me.AllowRemoveColumns = InheritableBoolean.True
 
 						Select Case Library.Login.LangSeqNum
-							Case 1
+							Case Library.EnumLangSeq.English
 								Me.ShowFieldChooser(Me.FindForm, " Additonal fields")
-							Case 2
+							Case Library.EnumLangSeq.BigFive
 								Me.ShowFieldChooser(Me.FindForm, " 附加欄位選擇")
-							Case 3
+							Case Library.EnumLangSeq.SimpleFive
 								Me.ShowFieldChooser(Me.FindForm, " 附加欄位選擇")
 						End Select
 					End If
@@ -466,7 +466,7 @@ Public Class GridEXa
 	End Sub
 
 	Public Sub fsuSetDropDownRunFilter()
-		Dim oColumn As GridEXColumn, oFilterCondistionStr As String
+		Dim oColumn As GridEXColumn, sFilterText As String
 		Dim oFilterCondition As New GridEXFilterCondition
 
 		Me.RootTable.FilterCondition = Nothing
@@ -482,11 +482,11 @@ Public Class GridEXa
 
 			' DBNull and Nothing both become an empty string, and an empty cell adds no condition
 			' for its column.
-			oFilterCondistionStr = IIf(Me.FilterRow.Cells(oColumn).Value Is DBNull.Value, "", Me.FilterRow.Cells(oColumn).Value)
-			oFilterCondistionStr = IIf(IsNothing(oFilterCondistionStr), "", oFilterCondistionStr)
+			sFilterText = IIf(Me.FilterRow.Cells(oColumn).Value Is DBNull.Value, "", Me.FilterRow.Cells(oColumn).Value)
+			sFilterText = IIf(IsNothing(sFilterText), "", sFilterText)
 
-			If oFilterCondistionStr <> "" Then
-				Dim iDelimStar As Integer
+			If sFilterText <> "" Then
+				Dim iDelimStart As Integer
 				Dim iDelimEnd As Integer
 				Dim iOperatorStartPos As Integer
 				Dim iOperatorEndPos As Integer
@@ -494,83 +494,83 @@ Public Class GridEXa
 				' Operators are tested longest first: "<>" before "<" and ">", ">=" before ">",
 				' "<=" before "<", because each shorter operator also appears inside the longer
 				' one.
-				If InStr(oFilterCondistionStr, "~") > 0 Then
+				If InStr(sFilterText, "~") > 0 Then
 					'1. from [value1] to [value2]
-					iDelimStar = oFilterCondistionStr.LastIndexOf("~")
-					iDelimEnd = oFilterCondistionStr.IndexOf("~")
+					iDelimEnd = sFilterText.LastIndexOf("~")
+					iDelimStart = sFilterText.IndexOf("~")
 
 					' Exactly one "~" is required; "10~20" becomes Between 10 and 20, while
 					' "1~2~3" adds no condition for this column.
-					If iDelimStar = iDelimEnd Then
+					If iDelimEnd = iDelimStart Then
 						oFilterCondition.AddCondition( _
 							New GridEXFilterCondition(oColumn, _
 							ConditionOperator.Between, _
-							Library.App.ParseText(oFilterCondistionStr.Substring(0, iDelimStar), oColumn), _
-							Library.App.ParseText(oFilterCondistionStr.Substring(iDelimStar + 1), oColumn)) _
+							Library.App.ParseText(sFilterText.Substring(0, iDelimEnd), oColumn), _
+							Library.App.ParseText(sFilterText.Substring(iDelimEnd + 1), oColumn)) _
 								)
 					End If
 
-				ElseIf InStr(oFilterCondistionStr, "<>") > 0 Then
+				ElseIf InStr(sFilterText, "<>") > 0 Then
 					'2. <[value]>
-					iOperatorStartPos = oFilterCondistionStr.LastIndexOf(">")
-					iOperatorEndPos = oFilterCondistionStr.IndexOf("<")
+					iOperatorEndPos = sFilterText.LastIndexOf(">")
+					iOperatorStartPos = sFilterText.IndexOf("<")
 					' The "<" must sit just before the last ">"; "<>abc" gives LastIndexOf(">") =
 					' 1 and IndexOf("<") = 0. String columns then get NotContains, all others
 					' NotEqual.
-					If iOperatorStartPos = iOperatorEndPos + 1 Then
+					If iOperatorEndPos = iOperatorStartPos + 1 Then
 						If InStr(oColumn.Type.ToString, "String") > 0 Then
 							oFilterCondition.AddCondition( _
 								New GridEXFilterCondition(oColumn, _
 								ConditionOperator.NotContains, _
-								Library.App.ParseText(oFilterCondistionStr.Substring(iOperatorStartPos + 1), oColumn)) _
+								Library.App.ParseText(sFilterText.Substring(iOperatorEndPos + 1), oColumn)) _
 									)
 						Else
-							oFilterCondition.AddCondition(New GridEXFilterCondition(oColumn, ConditionOperator.NotEqual, Library.App.ParseText(oFilterCondistionStr.Substring(iOperatorStartPos + 1), oColumn)))
+							oFilterCondition.AddCondition(New GridEXFilterCondition(oColumn, ConditionOperator.NotEqual, Library.App.ParseText(sFilterText.Substring(iOperatorEndPos + 1), oColumn)))
 						End If
 
 					End If
 
-				ElseIf InStr(oFilterCondistionStr, ">=") > 0 Then
+				ElseIf InStr(sFilterText, ">=") > 0 Then
 					'3. >=[value]
-					iOperatorStartPos = oFilterCondistionStr.LastIndexOf(">")
-					iOperatorEndPos = oFilterCondistionStr.IndexOf(">")
+					iOperatorEndPos = sFilterText.LastIndexOf(">")
+					iOperatorStartPos = sFilterText.IndexOf(">")
 					' Only a single ">" is accepted, and the value starts two characters after it,
 					' so ">=5" compares against "5".
-					If iOperatorStartPos = iOperatorEndPos Then
-						oFilterCondition.AddCondition(New GridEXFilterCondition(oColumn, ConditionOperator.GreaterThanOrEqualTo, Library.App.ParseText(oFilterCondistionStr.Substring(iOperatorStartPos + 2), oColumn)))
+					If iOperatorEndPos = iOperatorStartPos Then
+						oFilterCondition.AddCondition(New GridEXFilterCondition(oColumn, ConditionOperator.GreaterThanOrEqualTo, Library.App.ParseText(sFilterText.Substring(iOperatorEndPos + 2), oColumn)))
 					End If
 
-				ElseIf InStr(oFilterCondistionStr, ">") > 0 Then
+				ElseIf InStr(sFilterText, ">") > 0 Then
 					'4. >[value]
-					iOperatorStartPos = oFilterCondistionStr.LastIndexOf(">")
-					iOperatorEndPos = oFilterCondistionStr.IndexOf(">")
-					If iOperatorStartPos = iOperatorEndPos Then
-						oFilterCondition.AddCondition(New GridEXFilterCondition(oColumn, ConditionOperator.GreaterThan, Library.App.ParseText(oFilterCondistionStr.Substring(iOperatorStartPos + 1), oColumn)))
+					iOperatorEndPos = sFilterText.LastIndexOf(">")
+					iOperatorStartPos = sFilterText.IndexOf(">")
+					If iOperatorEndPos = iOperatorStartPos Then
+						oFilterCondition.AddCondition(New GridEXFilterCondition(oColumn, ConditionOperator.GreaterThan, Library.App.ParseText(sFilterText.Substring(iOperatorEndPos + 1), oColumn)))
 					End If
 
-				ElseIf InStr(oFilterCondistionStr, "<=") > 0 Then
+				ElseIf InStr(sFilterText, "<=") > 0 Then
 					'5. <=[value]
-					iOperatorStartPos = oFilterCondistionStr.LastIndexOf("<")
-					iOperatorEndPos = oFilterCondistionStr.IndexOf("<")
-					If iOperatorStartPos = iOperatorEndPos Then
-						oFilterCondition.AddCondition(New GridEXFilterCondition(oColumn, ConditionOperator.LessThanOrEqualTo, Library.App.ParseText(oFilterCondistionStr.Substring(iOperatorStartPos + 2), oColumn)))
+					iOperatorEndPos = sFilterText.LastIndexOf("<")
+					iOperatorStartPos = sFilterText.IndexOf("<")
+					If iOperatorEndPos = iOperatorStartPos Then
+						oFilterCondition.AddCondition(New GridEXFilterCondition(oColumn, ConditionOperator.LessThanOrEqualTo, Library.App.ParseText(sFilterText.Substring(iOperatorEndPos + 2), oColumn)))
 					End If
 
-				ElseIf InStr(oFilterCondistionStr, "<") > 0 Then
+				ElseIf InStr(sFilterText, "<") > 0 Then
 					'6. <[value]
-					iOperatorStartPos = oFilterCondistionStr.LastIndexOf("<")
-					iOperatorEndPos = oFilterCondistionStr.IndexOf("<")
-					If iOperatorStartPos = iOperatorEndPos Then
-						oFilterCondition.AddCondition(New GridEXFilterCondition(oColumn, ConditionOperator.LessThan, Library.App.ParseText(oFilterCondistionStr.Substring(iOperatorStartPos + 1), oColumn)))
+					iOperatorEndPos = sFilterText.LastIndexOf("<")
+					iOperatorStartPos = sFilterText.IndexOf("<")
+					If iOperatorEndPos = iOperatorStartPos Then
+						oFilterCondition.AddCondition(New GridEXFilterCondition(oColumn, ConditionOperator.LessThan, Library.App.ParseText(sFilterText.Substring(iOperatorEndPos + 1), oColumn)))
 					End If
 
 				ElseIf InStr(oColumn.Type.ToString, "String") > 0 Then
 					'7. String (begins with ...)
-					oFilterCondition.AddCondition(New GridEXFilterCondition(oColumn, ConditionOperator.BeginsWith, Library.App.ParseText(oFilterCondistionStr, oColumn)))
+					oFilterCondition.AddCondition(New GridEXFilterCondition(oColumn, ConditionOperator.BeginsWith, Library.App.ParseText(sFilterText, oColumn)))
 
 				Else
 					'8. equal to ...
-					oFilterCondition.AddCondition(New GridEXFilterCondition(oColumn, ConditionOperator.Equal, Library.App.ParseText(oFilterCondistionStr, oColumn)))
+					oFilterCondition.AddCondition(New GridEXFilterCondition(oColumn, ConditionOperator.Equal, Library.App.ParseText(sFilterText, oColumn)))
 				End If
 			End If
 		Next

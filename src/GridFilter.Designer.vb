@@ -12,7 +12,7 @@ Partial Class GridFilter
 
         'Add any initialization after the InitializeComponent() call
         Me.ShowInTaskbar = False
-        AddHandler mccOperatorList1.ValueChanged, AddressOf mccOperatorList1_SelectedIndexChanged_Handler
+        AddHandler mccOperatorList1.ValueChanged, AddressOf mccOperatorList1_ValueChanged_Handler
     End Sub
 
     'Form overrides dispose to clean up the component list.

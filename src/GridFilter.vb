@@ -148,7 +148,7 @@ Public Class GridFilter
         End If
     End Function
 
-    Private Sub mccOperatorList1_SelectedIndexChanged_Handler(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub mccOperatorList1_ValueChanged_Handler(ByVal sender As Object, ByVal e As System.EventArgs)
         Try
             Dim operator1 As ConditionOperator = CInt(Me.mccOperatorList1.DropDownList.GetValue("CNOP_Code"))
             If (operator1 = ConditionOperator.Between) OrElse (operator1 = ConditionOperator.NotBetween) Then
