@@ -298,7 +298,6 @@ Public Class MultiColumnCombo
     ' Description : To show all languange 
     '----------------------------------------------------------------------------------------
     Public Sub ShowAllLanguage()
-        Dim lsLangSeq As EnumLangSeq = Login.LangSeqNum
         Dim loCol As Janus.Windows.GridEX.GridEXColumn
 
         For Each loCol In Me.DropDownList.Tables(0).Columns
@@ -317,7 +316,7 @@ Public Class MultiColumnCombo
     ' Description : To show single languange that is logined
     '----------------------------------------------------------------------------------------
     Public Sub ShowSingleLanguage()
-        Dim lsLangSeq As EnumLangSeq = Login.LangSeqNum
+        Dim loLangSeq As EnumLangSeq = Login.LangSeqNum
         Dim loCol As Janus.Windows.GridEX.GridEXColumn
 
         For Each loCol In Me.DropDownList.Tables(0).Columns
@@ -326,11 +325,11 @@ Public Class MultiColumnCombo
             If InStr(loCol.Key, "_1") > 0 Then
                 ' Only the login language's column stays visible. Columns without a language
                 ' suffix keep the visibility set from the captions.
-                loCol.Visible = lsLangSeq = EnumLangSeq.Lang1
+                loCol.Visible = loLangSeq = EnumLangSeq.Lang1
             ElseIf InStr(loCol.Key, "_2") > 0 Then
-                loCol.Visible = lsLangSeq = EnumLangSeq.Lang2
+                loCol.Visible = loLangSeq = EnumLangSeq.Lang2
             ElseIf InStr(loCol.Key, "_3") > 0 Then
-                loCol.Visible = lsLangSeq = EnumLangSeq.Lang3
+                loCol.Visible = loLangSeq = EnumLangSeq.Lang3
             End If
         Next
         mbShowSingleLanguage = True
@@ -679,14 +678,14 @@ Public Class MultiColumnCombo
     End Sub
 
     Public Sub Reload()
-        Dim loDddlDs As New CustDataSet
+        Dim loDataSet As New CustDataSet
 
         ' Does nothing when there is no data source or no stored command to re-run.
         If Not IsNothing(mDataSource) Then
             If Not IsNothing(mDataSource.SqlCommand) Then
-                loDddlDs = App.GetDataSet(mDataSource.SqlCommand)
+                loDataSet = App.GetDataSet(mDataSource.SqlCommand)
                 Dim loRefControl() As RefControl = moRefControl
-                Me.LoadComboData(loDddlDs, Me.ValueMember, Me.DisplayMember)
+                Me.LoadComboData(loDataSet, Me.ValueMember, Me.DisplayMember)
                 moRefControl = loRefControl
                 Me.ShowSingleLanguage()
             End If
@@ -739,7 +738,6 @@ Public Class MultiColumnCombo
 
     Private Sub fsuSetCtrlLbl()
         Dim loCol As Janus.Windows.GridEX.GridEXColumn
-        Dim lsColumnName As String
         Dim arrCtrlLbl As String()
         Dim arrColLbl As String()
         Dim liOrd As Integer
@@ -774,7 +772,7 @@ Public Class MultiColumnCombo
                         ' A non-numeric or out-of-range index throws here and that entry is
                         ' skipped. The remaining entries still apply.
                         Try
-                            Me.DropDownList.Tables(0).Columns(CInt(arrCtrlLbl(0))).Caption = CType(arrCtrlLbl(1), String)
+                            Me.DropDownList.Tables(0).Columns(CInt(arrCtrlLbl(0))).Caption = arrCtrlLbl(1)
                             If arrCtrlLbl(2) = "Y" Then
                                 Me.DropDownList.Tables(0).Columns(CInt(arrCtrlLbl(0))).Visible = True
                             End If
@@ -848,11 +846,11 @@ Public Class MultiColumnCombo
         ' Only sequences 1 to 3 set the tooltip column. Any other value leaves it as it was, which
         ' is Nothing on the first load.
         Select Case Login.LangSeqNum
-            Case 1
+            Case EnumLangSeq.Lang1
                 msToolTipMember = msLang1ColumnName
-            Case 2
+            Case EnumLangSeq.Lang2
                 msToolTipMember = msLang2ColumnName
-            Case 3
+            Case EnumLangSeq.Lang3
                 msToolTipMember = msLang3ColumnName
         End Select
     End Sub

@@ -312,7 +312,7 @@ Public Class TCombo
                         End If
                     Case "NumericEdit"
                         Dim loEdit As NumericEdit = CType(loRefCtrl.Ctrl, NumericEdit)
-                        If mSelectedRow(loRefCtrl.BindColumnName) Is DBNull.Value And Not loEdit.NullBehavior = 0 Then
+                        If mSelectedRow(loRefCtrl.BindColumnName) Is DBNull.Value And Not loEdit.NullBehavior = NumericEditNullBehavior.Null Then
                             loEdit.Value = 0
                         Else
                             loEdit.Value = mSelectedRow(loRefCtrl.BindColumnName)
@@ -392,11 +392,11 @@ Public Class TCombo
         ' fsuValidate skips the lookup while the control is read-only, so ReadOnly is cleared for
         ' the lookup and the copy and then restored. Meanwhile the setter briefly re-enables the
         ' search button and resets the back colour.
-        Dim oReadOnly As Object = [ReadOnly]
+        Dim lbReadOnly As Boolean = [ReadOnly]
         [ReadOnly] = False
         fsuValidate()
         UpdateRefControl()
-        [ReadOnly] = CBool(oReadOnly)
+        [ReadOnly] = lbReadOnly
     End Sub
 
     Public Sub ClearRefControl()
@@ -423,7 +423,7 @@ Public Class TCombo
                         End If
                     Case "NumericEdit"
                         Dim loEdit As NumericEdit = CType(loRefCtrl.Ctrl, NumericEdit)
-                        If loEdit.NullBehavior = 0 Then
+                        If loEdit.NullBehavior = NumericEditNullBehavior.Null Then
                             loEdit.Value = DBNull.Value
                         Else
                             loEdit.Value = 0
@@ -478,7 +478,7 @@ Public Class TCombo
         fsuRemoveHandler()
 
         If IsDBNull(aText) Then
-            Text = CStr(Nothing)
+            Text = Nothing
         Else
             Text = CStr(aText)
         End If

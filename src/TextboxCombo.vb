@@ -40,7 +40,7 @@ Public Class TextboxCombo
     ''' </summary>
     Private msPurchaseOwnerCode As String = CompanyCode
     Public msHideCode As String
-    Private msTextCodeEnable As Boolean = True
+    Private mbTextCodeEnable As Boolean = True
 
     Public Property Mandatory() As Boolean
         Get
@@ -151,10 +151,10 @@ Public Class TextboxCombo
 
     Public Property TextCodeEnable() As Boolean
         Get
-            TextCodeEnable = msTextCodeEnable
+            TextCodeEnable = mbTextCodeEnable
         End Get
         Set(ByVal Value As Boolean)
-            msTextCodeEnable = Value
+            mbTextCodeEnable = Value
         End Set
     End Property
 
@@ -209,7 +209,7 @@ Public Class TextboxCombo
             ' Mandatory and TextCodeEnable reach txtCode only at load. Changing them later affects
             ' the back colour and validation, but not txtCode itself.
             txtCode.Mandatory = mbMandatory
-            txtCode.Enabled = msTextCodeEnable
+            txtCode.Enabled = mbTextCodeEnable
 
         Catch ex As Exception
             ShowErrorBox(ex, False)
@@ -348,21 +348,21 @@ Public Class TextboxCombo
     Public Sub ClearRefControl()
         If moRefControl IsNot Nothing Then
             For i As Integer = 0 To moRefControl.GetUpperBound(0) - 1
-                Dim msCtrlName As String = moRefControl(i).Ctrl.GetType().Name
-                Select Case (msCtrlName)
+                Dim lsCtrlName As String = moRefControl(i).Ctrl.GetType().Name
+                Select Case (lsCtrlName)
                     Case "Textbox"
                         Dim loTxt As Textbox = CType(moRefControl(i).Ctrl, Textbox)
                         loTxt.Text = ""
                         If loTxt.DataBindings.Count > 0 Then  'Bind only if .DataField <> ""
-                            Dim mloDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
-                            mloDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Text
+                            Dim loDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
+                            loDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Text
                         End If
                     Case "MultiColumnCombo"
                         Dim loTxt As MultiColumnCombo = CType(moRefControl(i).Ctrl, MultiColumnCombo)
                         loTxt.Value = ""
                         If loTxt.DataBindings.Count > 0 Then  'Bind only if .DataField <> ""
-                            Dim mloDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
-                            mloDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Value
+                            Dim loDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
+                            loDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Value
                         End If
                     Case "NumericEdit"
                         Dim loTxt As NumericEdit = CType(moRefControl(i).Ctrl, NumericEdit)
@@ -374,29 +374,29 @@ Public Class TextboxCombo
                             loTxt.Value = 0
                         End If
                         If loTxt.DataBindings.Count > 0 Then  'Bind only if .DataField <> ""
-                            Dim mloDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
-                            mloDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Value
+                            Dim loDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
+                            loDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Value
                         End If
                     Case "CheckBox"
                         Dim loTxt As CheckBox = CType(moRefControl(i).Ctrl, CheckBox)
                         loTxt.Checked = False
                         If loTxt.DataBindings.Count > 0 Then  'Bind only if .DataField <> ""
-                            Dim mloDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
-                            mloDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Checked
+                            Dim loDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
+                            loDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Checked
                         End If
                     Case "MaskedEdit"
                         Dim loTxt As MaskedEdit = CType(moRefControl(i).Ctrl, MaskedEdit)
                         loTxt.Text = ""
                         If loTxt.DataBindings.Count > 0 Then  'Bind only if .DataField <> ""
-                            Dim mloDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
-                            mloDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Text
+                            Dim loDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
+                            loDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Text
                         End If
                     Case "MaskedEdita"
                         Dim loTxt As MaskedEdita = CType(moRefControl(i).Ctrl, MaskedEdita)
                         loTxt.Text = ""
                         If loTxt.DataBindings.Count > 0 Then  'Bind only if .DataField <> ""
-                            Dim mloDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
-                            mloDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Text
+                            Dim loDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
+                            loDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Text
                         End If
                 End Select
             Next
@@ -427,8 +427,8 @@ Public Class TextboxCombo
                     If blnDisplay Then
                         ' The match is on the exact runtime type name. A control of any other or
                         ' derived type is skipped without an error.
-                        Dim msCtrlName As String = moRefControl(i).Ctrl.GetType().Name
-                        Select Case (msCtrlName)
+                        Dim lsCtrlName As String = moRefControl(i).Ctrl.GetType().Name
+                        Select Case (lsCtrlName)
                             Case "Textbox"
                                 Dim loTxt As Textbox = CType(moRefControl(i).Ctrl, Textbox)
                                 If moDRV(moRefControl(i).BindColumnName) Is DBNull.Value Then
@@ -441,8 +441,8 @@ Public Class TextboxCombo
                                     ' be a DataRowView or the cast throws. Writing to the row
                                     ' directly puts the value in the bound data even though the
                                     ' control's binding has not pushed it.
-                                    Dim mloDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
-                                    mloDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Text
+                                    Dim loDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
+                                    loDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Text
                                 End If
 
                             Case "MultiColumnCombo"
@@ -453,8 +453,8 @@ Public Class TextboxCombo
                                     loTxt.Value = moDRV(moRefControl(i).BindColumnName)
                                 End If
                                 If loTxt.DataBindings.Count > 0 Then  'Bind only if .DataField <> ""
-                                    Dim mloDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
-                                    mloDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Value
+                                    Dim loDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
+                                    loDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Value
                                 End If
 
                             Case "NumericEdit"
@@ -465,16 +465,16 @@ Public Class TextboxCombo
                                     loTxt.Value = moDRV(moRefControl(i).BindColumnName)
                                 End If
                                 If loTxt.DataBindings.Count > 0 Then  'Bind only if .DataField <> ""
-                                    Dim mloDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
-                                    mloDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Value
+                                    Dim loDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
+                                    loDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Value
                                 End If
 
                             Case "CheckBox"
                                 Dim loTxt As CheckBox = CType(moRefControl(i).Ctrl, CheckBox)
                                 loTxt.Checked = Not IsDBNull(moDRV(moRefControl(i).BindColumnName)) AndAlso CType(moDRV(moRefControl(i).BindColumnName), Boolean)
                                 If loTxt.DataBindings.Count > 0 Then  'Bind only if .DataField <> ""
-                                    Dim mloDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
-                                    mloDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Checked
+                                    Dim loDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
+                                    loDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Checked
                                 End If
 
                             Case "MaskedEdit"
@@ -485,8 +485,8 @@ Public Class TextboxCombo
                                     loTxt.Text = CType(moDRV(moRefControl(i).BindColumnName), String)
                                 End If
                                 If loTxt.DataBindings.Count > 0 Then  'Bind only if .DataField <> ""
-                                    Dim mloDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
-                                    mloDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Text
+                                    Dim loDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
+                                    loDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Text
                                 End If
 
                             Case "MaskedEdita"
@@ -497,8 +497,8 @@ Public Class TextboxCombo
                                     loTxt.Text = CType(moDRV(moRefControl(i).BindColumnName), String)
                                 End If
                                 If loTxt.DataBindings.Count > 0 Then  'Bind only if .DataField <> ""
-                                    Dim mloDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
-                                    mloDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Text
+                                    Dim loDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
+                                    loDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Text
                                 End If
 
                         End Select
@@ -532,8 +532,8 @@ Public Class TextboxCombo
                 End If
 
                 If blnDisplay Then
-                    Dim msCtrlName As String = moRefControl(i).Ctrl.GetType().Name
-                    Select Case (msCtrlName)
+                    Dim lsCtrlName As String = moRefControl(i).Ctrl.GetType().Name
+                    Select Case (lsCtrlName)
                         Case "Textbox"
                             Dim loTxt As Textbox = CType(moRefControl(i).Ctrl, Textbox)
                             If aoSelectedRow.Cells(moRefControl(i).BindColumnName).Value Is DBNull.Value Then
@@ -542,8 +542,8 @@ Public Class TextboxCombo
                                 loTxt.Text = CType(aoSelectedRow.Cells(moRefControl(i).BindColumnName).Value, String)
                             End If
                             If loTxt.DataBindings.Count > 0 Then  'Bind only if .DataField <> ""
-                                Dim mloDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
-                                mloDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Text
+                                Dim loDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
+                                loDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Text
                             End If
 
                         Case "MultiColumnCombo"
@@ -554,8 +554,8 @@ Public Class TextboxCombo
                                 loTxt.Value = aoSelectedRow.Cells(moRefControl(i).BindColumnName).Value
                             End If
                             If loTxt.DataBindings.Count > 0 Then  'Bind only if .DataField <> ""
-                                Dim mloDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
-                                mloDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Value
+                                Dim loDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
+                                loDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Value
                             End If
 
                         Case "NumericEdit"
@@ -566,16 +566,16 @@ Public Class TextboxCombo
                                 loTxt.Value = aoSelectedRow.Cells(moRefControl(i).BindColumnName).Value
                             End If
                             If loTxt.DataBindings.Count > 0 Then  'Bind only if .DataField <> ""
-                                Dim mloDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
-                                mloDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Value
+                                Dim loDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
+                                loDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Value
                             End If
 
                         Case "CheckBox"
                             Dim loTxt As CheckBox = CType(moRefControl(i).Ctrl, CheckBox)
                             loTxt.Checked = Not IsDBNull(aoSelectedRow.Cells(moRefControl(i).BindColumnName).Value) AndAlso CType(aoSelectedRow.Cells(moRefControl(i).BindColumnName).Value, Boolean)
                             If loTxt.DataBindings.Count > 0 Then  'Bind only if .DataField <> ""
-                                Dim mloDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
-                                mloDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Checked
+                                Dim loDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
+                                loDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Checked
                             End If
 
                         Case "MaskedEdit"
@@ -586,8 +586,8 @@ Public Class TextboxCombo
                                 loTxt.Text = CType(aoSelectedRow.Cells(moRefControl(i).BindColumnName).Value, String)
                             End If
                             If loTxt.DataBindings.Count > 0 Then  'Bind only if .DataField <> ""
-                                Dim mloDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
-                                mloDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Text
+                                Dim loDRV As System.Data.DataRowView = CType(loTxt.DataBindings(0).DataSource, System.Data.DataRowView)
+                                loDRV(loTxt.DataBindings(0).BindingMemberInfo.BindingField) = loTxt.Text
                             End If
                     End Select
                 End If
@@ -656,7 +656,7 @@ Public Class TextboxCombo
         ' stale data from an earlier code never survives a failed lookup.
         Dim loDs As CustDataSet = GetDataSet(ffnGetValidateSP(miSearchType))
         If loDs.Tables(0).Rows.Count > 0 Then
-            moDRV = CType(loDs.Tables(0).DefaultView().Item(0), DataRowView)
+            moDRV = loDs.Tables(0).DefaultView().Item(0)
             Return True
         Else
             moDRV = Nothing
