@@ -3,7 +3,7 @@ namespace CustomControls
     public enum BlendOperation : byte
     {
         /// <summary>
-        /// Sets the destination bitmap Dth the blended result of the source and destination bitmaps.
+        /// Sets the destination bitmap with the blended result of the source and destination bitmaps.
         /// </summary>
         AC_SRC_OVER = 0x00
     }

@@ -34,34 +34,34 @@ namespace CustomControls
 		#region	public methods
 		public void DrawIcon( Graphics g, Image icon, Rectangle bounds, bool selected, bool enabled, bool ischecked )
 		{
-			int dx, x;
+			int y, x;
 
-			dx = bounds.Top + ( selectionHeight - iconWidth ) / 2;
+			y = bounds.Top + ( selectionHeight - iconWidth ) / 2;
 			x = bounds.Left + ( leftMarginWidth - iconWidth ) / 2;
 
 			if ( !enabled )	
-				ControlPaint.DrawImageDisabled( g, icon, x, dx, SystemColors.HighlightText );	
+				ControlPaint.DrawImageDisabled( g, icon, x, y, SystemColors.HighlightText );	
 			else if ( selected )
 			{
-				ControlPaint.DrawImageDisabled( g, icon, x, dx, Color.Black );
-				g.DrawImage( icon, x, dx - 1 );	
+				ControlPaint.DrawImageDisabled( g, icon, x, y, Color.Black );
+				g.DrawImage( icon, x, y - 1 );	
 			}
 			else
-				g.DrawImage( icon, x, dx );	
+				g.DrawImage( icon, x, y );	
 		}
 		public void DrawCheckmark( Graphics g, Rectangle bounds, bool selected )
 		{
-			int dx, x;
-			dx = bounds.Top + ( selectionHeight - iconHeight ) / 2;
+			int y, x;
+			y = bounds.Top + ( selectionHeight - iconHeight ) / 2;
 			x = bounds.Left + ( leftMarginWidth - iconWidth ) / 2;
 
-			ControlPaint.DrawMenuGlyph( g, new Rectangle( x + 1, dx, iconWidth, iconWidth ), MenuGlyph.Checkmark );
-			using ( Pen p = new Pen( CustomMenu.selectionbordercolor ) ) g.DrawRectangle( p, x, dx, iconWidth, iconWidth );
+			ControlPaint.DrawMenuGlyph( g, new Rectangle( x + 1, y, iconWidth, iconWidth ), MenuGlyph.Checkmark );
+			using ( Pen p = new Pen( CustomMenu.selectionbordercolor ) ) g.DrawRectangle( p, x, y, iconWidth, iconWidth );
 		}
 		
 		public void DrawMenuText( Graphics g, Rectangle bounds, string text, string shortcut, bool enabled, bool toplevel, DrawItemState state )
 		{
-			int l, shortcutWidth, x, dx;;
+			int l, textWidth, x, y;
 			Brush tb;
 			StringFormat fmt = new StringFormat();
 			
@@ -75,20 +75,20 @@ namespace CustomControls
 				if ( l != -1 ) text= text.Remove( l, 1 );
 			}
 			
-			shortcutWidth = (int)g.MeasureString( text, SystemInformation.MenuFont ).Width;
+			textWidth = (int)g.MeasureString( text, SystemInformation.MenuFont ).Width;
 			
-			x = ( toplevel ? bounds.Left + ( bounds.Width - shortcutWidth ) / 2 : bounds.Left + iconWidth + 10 );
-			dx = 4; if ( toplevel ) dx = 2;
-			dx = bounds.Top + dx;
+			x = ( toplevel ? bounds.Left + ( bounds.Width - textWidth ) / 2 : bounds.Left + iconWidth + 10 );
+			y = 4; if ( toplevel ) y = 2;
+			y = bounds.Top + y;
 			tb = null;
 			if ( !enabled ) tb= new SolidBrush( Color.FromArgb( 120, SystemColors.MenuText ) );
 			else tb= new SolidBrush( Color.Black );
-			g.DrawString( text, SystemInformation.MenuFont, tb, x, dx, fmt );
+			g.DrawString( text, SystemInformation.MenuFont, tb, x, y, fmt );
 			
 			if (!toplevel)
 			{
 				fmt.FormatFlags |= StringFormatFlags.DirectionRightToLeft;
-				g.DrawString( shortcut, SystemInformation.MenuFont, tb, bounds.Width - 10, dx, fmt );
+				g.DrawString( shortcut, SystemInformation.MenuFont, tb, bounds.Width - 10, y, fmt );
 			}
 			tb.Dispose();
 			fmt.Dispose();
@@ -217,8 +217,8 @@ namespace CustomControls
 					shortcut = "";
 				}
 				int width = ( int )e.Graphics.MeasureString( Text + shortcut, SystemInformation.MenuFont ).Width;
-				int iconHeight = 4;
-				e.ItemHeight = SystemInformation.MenuHeight + iconHeight;
+				int extraHeight = 4;
+				e.ItemHeight = SystemInformation.MenuHeight + extraHeight;
 
 				if ( toplevel )e.ItemWidth = width - 5;
 				else e.ItemWidth = Math.Max( 160, width + 50 );
@@ -235,7 +235,6 @@ namespace CustomControls
 			bool selected = ( e.State & DrawItemState.Selected ) > 0;
 			bool toplevel = Parent == Parent.GetMainMenu();
 			bool hasicon = ( Icon != null );
-			bool enabled = Enabled;
 			
 			DrawBackground( g, bounds, e.State, toplevel, hasicon, Enabled );
 			

@@ -7,7 +7,7 @@ namespace CustomControls
 	{
 		protected override void OnDrawItem( StatusBarDrawItemEventArgs sbdiea ) 
 		{ 
-			( ( CustomStatusBarPanel )( object )sbdiea.Panel ).DrawPanel( sbdiea ); 
+			( ( CustomStatusBarPanel )sbdiea.Panel ).DrawPanel( sbdiea ); 
 		} 
 	}
 }
