@@ -52,7 +52,7 @@ namespace CustomControls
         CancelBindRowHandler onCancelBindRow = null;
         BindRowHandler onBindRowHandler = null;
         int editingRow = -1;
-        bool bModifed = false;
+        bool bModified = false;
         bool allowSendSetCellTextEvent = true;
         Cell _oldCell = null;
 
@@ -134,7 +134,7 @@ namespace CustomControls
         {
             for (int i = values.GetLowerBound(0); i <= values.GetUpperBound(0); i++)
             {
-                bool bright = true;
+                bool bMatch = true;
 
                 for (int j = 0; j < tfs.Fields.Count; j++)
                 {
@@ -144,13 +144,13 @@ namespace CustomControls
                         Cell cell = gridControl.GridHandle.Cell(rowIndex, tf.ColumnIndex);
                         if (cell.Text != values[i, tf.ColumnIndex])
                         {
-                            bright = false;
+                            bMatch = false;
                             break;
                         }
                     }
                 }
 
-                if (bright)
+                if (bMatch)
                 {
                     // update the valies...
                     for (int j = 0; j < tfs.Fields.Count; j++)
@@ -320,7 +320,7 @@ namespace CustomControls
         {
             for (int i = this.grid1.FixedRows; i < this.grid1.Rows; i++)
             {
-                bool bright = true;
+                bool bMatch = true;
                 foreach (TableField tf in fields)
                 {
                     if (tf.IsKey)
@@ -336,12 +336,12 @@ namespace CustomControls
                         }
                         if (value != this.grid1.Cell(i, tf.ColumnIndex).Text.Trim())
                         {
-                            bright = false;
+                            bMatch = false;
                             break;
                         }
                     }
                 }
-                if (bright)
+                if (bMatch)
                     return i;
             }
             return -1;
@@ -740,7 +740,7 @@ namespace CustomControls
                             }
                             else
                             {
-                                bModifed = true;
+                                bModified = true;
                             }
                             if (this.grid1.InvokeRequired == true)
                             {
@@ -785,7 +785,7 @@ namespace CustomControls
                 }
                 else
                 {
-                    this.bModifed = true;
+                    this.bModified = true;
                 }
             }
             if (bSucceed)
@@ -857,7 +857,7 @@ namespace CustomControls
                     tf.Value = tf.Value;
                 }
             }
-            this.bModifed = true;
+            this.bModified = true;
             allowSendSetCellTextEvent = true;
         }
 
@@ -910,7 +910,7 @@ namespace CustomControls
                     tf.Value = tf.Value;
                 }
             }
-            this.bModifed = true;
+            this.bModified = true;
             allowSendSetCellTextEvent = true;
         }
 
@@ -945,7 +945,7 @@ namespace CustomControls
                     }
 
                     bool bResult = tfg.CommitModify();
-                    if (bResult) bModifed = false;
+                    if (bResult) bModified = false;
                     return bResult;
                 }
             }
@@ -984,7 +984,7 @@ namespace CustomControls
                         }
 
                         bool bResult = tfg.CommitModify();
-                        if (bResult) bModifed = false;
+                        if (bResult) bModified = false;
                         return bResult;
                     }
                 }
@@ -1118,8 +1118,8 @@ namespace CustomControls
 
         public bool Modified
         {
-            get { return bModifed; }
-            set { bModifed = value; }
+            get { return bModified; }
+            set { bModified = value; }
         }
         #endregion
 
@@ -1172,7 +1172,7 @@ namespace CustomControls
         private void grid1_EditRow(Object Sender, FlexCell.Grid.EditRowEventArgs e)
         {
             editingRow = e.Row;
-            bModifed = true;
+            bModified = true;
         }
 
         private void grid1_ButtonClick(Object Sender, FlexCell.Grid.ButtonClickEventArgs e)
